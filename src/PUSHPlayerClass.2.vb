@@ -32,9 +32,6 @@ Public Class PUSHPlayerClass
     Private vfPlayer As VoiceFilePUSHPlayer
     Public PlayVoiceFiles As Boolean = True
 
-    Private Declare Function get_GetLevelDSP_memaddress Lib "dsp.dll" () As Integer
-    Private Declare Sub GetRMSLevel Lib "dsp.dll" (ByVal Streamhandle As Integer, ByRef levelLeft As Integer, ByRef levelRight As Integer)
-    Private Declare Function get_GainDSP_memaddress Lib "dsp.dll" () As Integer
 
 
     Public ReadOnly Property BassMixHandle() As Integer
@@ -222,7 +219,7 @@ Public Class PUSHPlayerClass
 
                 ' A zero-length put returns the bytes already queued. The loop sleeps while a full
                 ' BufferSize is queued and pushes again once it drops below.
-                b = BASS_StreamPutData(vfPlayer.OutStream, 0, 0)
+                b = BASS_StreamPutData(vfPlayer.OutStream, IntPtr.Zero, 0)
                 If b >= BufferSize Then
                     System.Threading.Thread.Sleep(5)
                 Else

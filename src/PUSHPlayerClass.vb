@@ -1,5 +1,4 @@
 Public Class ProjectClass
-    Private Declare Function get_GainDSP_memaddress Lib "dsp.dll" Alias "get_GainDSP_memaddress" () As Integer
 
     Public AudioLibrarySettings As New Project_AudioLibrarySettingsClass
 
@@ -341,8 +340,8 @@ Public Class ProjectClass
         ' been covered, or until CancelExport is set. ReadBytes grows by the full block each pass,
         ' whatever was actually read, so the file always ends on a whole 100000-byte block.
         Do While (VoiceFilePlayer.Push Or ReadBytes < MusicTotalBytes) And Me.CancelExport = False
-            BASSMain.BASS_ChannelGetData(MasterMixHandle, BufferPtr.ToInt32, Buffer)
-            BASSWMA.BASS_WMA_EncodeWrite(hWMAEnc, BufferPtr.ToInt32, Buffer)
+            BASSMain.BASS_ChannelGetData(MasterMixHandle, BufferPtr, Buffer)
+            BASSWMA.BASS_WMA_EncodeWrite(hWMAEnc, BufferPtr, Buffer)
             ' Lets the form handle events during export, which is the only way CancelExport can
             ' become True inside this loop.
             System.Windows.Forms.Application.DoEvents()

@@ -6,23 +6,23 @@ Public Class PlayerClockClass
     Private Stime As Double
 
     Public Sub Reset()
-        Stime = Timer
+        Stime = DateAndTime.Timer
     End Sub
 
     Public Function GetTime() As Double
-        GetTime = Timer - Stime
+        GetTime = DateAndTime.Timer - Stime
         If GetTime < 0 Then
             'Handle midnight - at midnight Timer resets to zero:
             Stime = -1 * (86400 - Stime)
             ' Example: started at 86390, Timer now 5 gives -86385; Stime becomes -10, so elapsed
             ' reads 15.
-            GetTime = Timer - Stime
+            GetTime = DateAndTime.Timer - Stime
         End If
     End Function
 
     Public Sub SetTime(ByVal Secs As Double)
         ' Backdates the start so GetTime returns Secs at once and counts on from there.
-        Stime = Timer - Secs
+        Stime = DateAndTime.Timer - Secs
     End Sub
 End Class
 
@@ -47,8 +47,6 @@ Public Class PlayerClass
     Private LastSeekTime As Double
 
 
-    Private Declare Function get_GetLevelDSP_memaddress Lib "dsp.dll" () As Int32
-    Private Declare Sub GetRMSLevel Lib "dsp.dll" (ByVal Streamhandle As Int32, ByRef levelLeft As Int32, ByRef levelRight As Int32)
 
     Private curVoiceGain As Int32
     Private VoiceGainDSPHandle As Int32
@@ -84,7 +82,6 @@ Public Class PlayerClass
         Return (L + R) / 2
     End Function
 
-    Private Declare Function get_GainDSP_memaddress Lib "dsp.dll" () As Int32
     Public Property MusicFilePlayer() As MusicFilePlayerClass
         Get
             Return wMusicFilePlayer

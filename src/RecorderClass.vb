@@ -17,8 +17,6 @@ Public Class RecorderClass
 
 
 #Region "DLL imports"
-    Private Declare Sub GetLevelDSP Lib "dsp.dll" (ByVal handle As Integer, ByVal channel As Integer, ByVal buffer As Integer, ByVal length As Integer, ByVal user As Integer)
-    Private Declare Sub GetRMSLevel Lib "dsp.dll" (ByVal Streamhandle As Integer, ByRef levelLeft As Integer, ByRef levelRight As Integer)
 #End Region
 
     Private DeviceN As Integer = -1 'XXX this purposedly wrong parameter is to trigger an exception in case the device number is wrong
@@ -159,7 +157,7 @@ Public Class RecorderClass
 
         isRecording = True
         ' Data already buffered before Start is added to the discard count, so it is dropped too.
-        BytesToDiscard += BASS_ChannelGetData(recHandle, 0, 0) 'Gets the first available samples
+        BytesToDiscard += BASS_ChannelGetData(recHandle, IntPtr.Zero, 0) 'Gets the first available samples
         Me.wThread.Start()
     End Sub
 
@@ -185,7 +183,7 @@ Public Class RecorderClass
                         NeedsToDiscard = False
 
                         b = Runtime.InteropServices.Marshal.AllocHGlobal(BytesToDiscard + 10)
-                        BASS_ChannelGetData(recHandle, b.ToInt32, BytesToDiscard)
+                        BASS_ChannelGetData(recHandle, b, BytesToDiscard)
                         Runtime.InteropServices.Marshal.FreeHGlobal(b)
                     End If
                 Else
@@ -197,11 +195,11 @@ Public Class RecorderClass
 
                         getsize = BASS_ChannelGetData(recHandle, Nothing, Nothing)
                         Buffer = Runtime.InteropServices.Marshal.AllocHGlobal(getsize + 10)
-                        BASS_ChannelGetData(recHandle, Buffer.ToInt32, getsize)
+                        BASS_ChannelGetData(recHandle, Buffer, getsize)
                         ' The level DSP runs on the same buffer before encoding, so GetRMS
                         ' reflects what is written to the file.
-                        GetLevelDSP(0, recHandle, Buffer.ToInt32, getsize, 0)
-                        BASS_WMA_EncodeWrite(encHandle, Buffer.ToInt32, getsize)
+                        GetLevelDSP(0, recHandle, Buffer, getsize, 0)
+                        BASS_WMA_EncodeWrite(encHandle, Buffer, getsize)
 
                         Runtime.InteropServices.Marshal.FreeHGlobal(Buffer)
                     End If
@@ -216,9 +214,9 @@ Public Class RecorderClass
                 If SizeToDeliver > 0 Then
                     Dim Buffer As IntPtr
                     Buffer = Runtime.InteropServices.Marshal.AllocHGlobal(SizeToDeliver + 10)
-                    BASS_ChannelGetData(recHandle, Buffer.ToInt32, SizeToDeliver)
+                    BASS_ChannelGetData(recHandle, Buffer, SizeToDeliver)
 
-                    BASS_WMA_EncodeWrite(encHandle, Buffer.ToInt32, SizeToDeliver)
+                    BASS_WMA_EncodeWrite(encHandle, Buffer, SizeToDeliver)
 
                     Runtime.InteropServices.Marshal.FreeHGlobal(Buffer)
                 End If

@@ -36,10 +36,7 @@ Public Class RecorderClassV2
     Dim EncEndThread As Boolean
     Dim EncThreadLock As New Object
 
-    Private Declare Sub GetLevelDSP Lib "dsp.dll" _
-  (ByVal handle As Int32, ByVal channel As Int32, ByVal buffer As Int32, ByVal length As Int32, ByVal user As Int32)
 
-    Private Declare Sub GetRMSLevel Lib "dsp.dll" (ByVal Streamhandle As Integer, ByRef levelLeft As Integer, ByRef levelRight As Integer)
 
 
     ''' <summary>
@@ -121,7 +118,7 @@ Public Class RecorderClassV2
                     BASS_RecordSetDevice(DeviceN)
 
                     'get the time before reading
-                    Dim start As Double = Timer()
+                    Dim start As Double = DateAndTime.Timer()
                     'check when device starts returning audio
                     Dim i As Int32
                     ' Spins until the device returns its first data. The time this takes is added
@@ -131,7 +128,7 @@ Public Class RecorderClassV2
                     Loop While i = 0
 
                     'calculate bytes to discard
-                    Dim TimeDiff As Double = Timer() - start
+                    Dim TimeDiff As Double = DateAndTime.Timer() - start
                     TimeDiff = UTIL_FixValue(TimeDiff, 0, 1000)
                     BytesToDiscard = BytesToDiscard + util_FixByteNumber(TimeDiff * 44.1)
 
@@ -394,16 +391,16 @@ Public Class RecorderClassV2
 
 
         ''' <summary>
-        ''' Addresses are Int32 values to match the declared native signatures.
+        ''' Addresses travel as IntPtr, so they stay whole in a 64-bit process.
         ''' </summary>
-        Public ReadOnly Property WriteAddress() As Int32
+        Public ReadOnly Property WriteAddress() As IntPtr
             Get
-                Return buffer.ToInt32 + wBytesWritten
+                Return buffer + wBytesWritten
             End Get
         End Property
-        Public ReadOnly Property ReadAddress() As Int32
+        Public ReadOnly Property ReadAddress() As IntPtr
             Get
-                Return buffer.ToInt32
+                Return buffer
             End Get
         End Property
 

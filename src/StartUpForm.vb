@@ -41,7 +41,7 @@ Public Class StartUpForm
         Dim vListObj As New VoiceFilesListClass
         Dim plClock As New PlayerClockClass
 
-        Dim vp1 As VoicePlayerClass
+        Dim vp1 As VoiceFilesPlayerClass
 
         Dim mixerHandle As Integer = BassMix.BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, BASSFlag.BASS_DEFAULT)
 
@@ -264,10 +264,10 @@ Public Class StartUpForm
         ' Each pass pushes one more block, then waits about 0.1 s while DoEvents keeps the form
         ' responsive. The loop ends only when Push returns False.
         Do While vPushPlayer.Push = True
-            tSample = Timer
+            tSample = DateAndTime.Timer
             ' Timer counts seconds since midnight, so the second test ends the 0.1 s wait if the
             ' clock wraps back to zero during it.
-            Do While Timer - tSample < 0.1 AndAlso Timer >= tSample
+            Do While DateAndTime.Timer - tSample < 0.1 AndAlso DateAndTime.Timer >= tSample
                 Application.DoEvents()
             Loop
             I = I + 1

@@ -58,10 +58,10 @@ Public Class TagReaderClass
 
     Private Function GetTag(ByVal Tag As String) As String
         ' A zero pointer means there is no text, which becomes an empty string.
-        Dim wPtr As Integer = TAGS_Read(Me.wStream, Tag)
-        If wPtr <> 0 Then
-            Dim PtrResult As New IntPtr(wPtr)
-            Dim wResult As String = Runtime.InteropServices.Marshal.PtrToStringAnsi(CType(wPtr, System.IntPtr))
+        Dim wPtr As IntPtr = TAGS_Read(Me.wStream, Tag)
+        If wPtr <> IntPtr.Zero Then
+            Dim PtrResult As IntPtr = wPtr
+            Dim wResult As String = Runtime.InteropServices.Marshal.PtrToStringAnsi(wPtr)
             Return wResult
         End If
 

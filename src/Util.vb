@@ -5,17 +5,6 @@ Imports System.Runtime.InteropServices
 
 
 Module Util
-    <DllImport("tags.dll", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> Public Function TAGS_Read( _
-            ByVal handle As Integer, _
-            <MarshalAs(UnmanagedType.LPStr)> _
-            ByVal fmt As String) As Integer
-
-    End Function
-    <DllImport("tags.dll", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> _
-    Public Function TAGS_GetLastErrorDesc() As Integer
-    End Function
-    <DllImport("tags.dll", ExactSpelling:=True, CharSet:=CharSet.Ansi, SetLastError:=True)> Public Function TAGS_GetVersion() As Integer
-    End Function
 
     '-------------------------------------------------------------
     ' This function receives the RMS for the channels.
@@ -366,7 +355,6 @@ Public Class VoiceFilePUSHPlayer
 
     ' OUTPUT STREAM
     Private outStreamHandle As Integer
-    Private Declare Function get_MakeMonoDSP_memaddress Lib "dsp.dll" () As Integer
     Public ReadOnly Property OutStream() As Integer
         Get
             Return Me.outStreamHandle
@@ -435,14 +423,14 @@ Public Class VoiceFilePUSHPlayer
             toWrite = CInt(UTIL_FixValue(Me.util_DataAvailable(currentStream), 0, MaxBytes))
             If toWrite <> 0 Then
                 If WriteBuffer = True Then
-                    BASS_ChannelGetData(currentStream, Me.BufferDataBlock.ToInt32, toWrite) 'put (toWrite) bytes of current stream data into (BufferDataBlock)
-                    BASS_StreamPutData(Me.outStreamHandle, Me.BufferDataBlock.ToInt32, toWrite) 'push data to output stream.
+                    BASS_ChannelGetData(currentStream, Me.BufferDataBlock, toWrite) 'put (toWrite) bytes of current stream data into (BufferDataBlock)
+                    BASS_StreamPutData(Me.outStreamHandle, Me.BufferDataBlock, toWrite) 'push data to output stream.
                 End If
             Else
                 ' 176 bytes is 44 frames, about 1 ms, and keeps the caller's position moving.
                 toWrite = util_FixByteNumber(176)
                 If WriteBuffer = True Then
-                    BASS_StreamPutData(Me.outStreamHandle, Me.EmptyDataBlock.ToInt32, toWrite) 'push (null)data to output stream.
+                    BASS_StreamPutData(Me.outStreamHandle, Me.EmptyDataBlock, toWrite) 'push (null)data to output stream.
                 End If
             End If
             If WriteBuffer = False Then
@@ -467,7 +455,7 @@ Public Class VoiceFilePUSHPlayer
                 ' written.
                 If toWrite = 0 Then toWrite = util_FixByteNumber(176)
                 If WriteBuffer = True Then
-                    BASS_StreamPutData(Me.outStreamHandle, Me.EmptyDataBlock.ToInt32, toWrite) 'push (null)data to output stream.
+                    BASS_StreamPutData(Me.outStreamHandle, Me.EmptyDataBlock, toWrite) 'push (null)data to output stream.
                 End If
                 Return toWrite
 

@@ -99,7 +99,7 @@ Public Class VoiceFileClass
     ' Only whole blocks are measured; any tail shorter than DataLength is not examined.
     While Length > DataLength
       'Extract Data from stream
-      BassMain.BASS_ChannelGetData(wStream, DataPtr.ToInt32, DataLength)
+      BassMain.BASS_ChannelGetData(wStream, DataPtr, DataLength)
 
       'Copy unmanaged data to BA()
       Marshal.Copy(DataPtr, BA, 0, NumSamples)
@@ -380,7 +380,6 @@ Public Class VoiceFilesPlayerClass
 
 
 #Region "DLL Function Calls"
-  Private Declare Function get_MakeMonoDSP_memaddress Lib "dsp.dll" () As Integer
 #End Region
 
   Public Structure VoiceFileHolderStruct
@@ -532,7 +531,7 @@ Public Class VoiceFilesPlayerClass
         BassMain.BASS_ChannelStop(SortedVFList(vfIndex).StreamHandle)
 
         '' Collect far more audio data so bass can finish preparing for playing
-        BassMain.BASS_ChannelGetData(SortedVFList(vfIndex).StreamHandle, DataPtr.ToInt32, 100000)
+        BassMain.BASS_ChannelGetData(SortedVFList(vfIndex).StreamHandle, DataPtr, 100000)
 
         vfIndex += 1
       Next

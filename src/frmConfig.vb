@@ -262,7 +262,7 @@ Public Class frmConfig
         ' frames.
         recByteSampleCount = CInt(recByteCount / 2)
         ReDim recDataArr16(recByteSampleCount)
-        BASS_ChannelGetData(recHandle, pwfx.ToInt32(), recByteCount)
+        BASS_ChannelGetData(recHandle, pwfx, recByteCount)
         Marshal.Copy(pwfx, recDataArr16, 0, recByteSampleCount)
         Marshal.FreeHGlobal(pwfx)
 

@@ -39,7 +39,7 @@ Partial Public Class frmPlayer
     Public Sub Init()
 
         'Init app
-        PbMicX1.MixerName = App.AudioSettings.DeviceN() - 1
+        PbMicX1.MixerSelect = App.AudioSettings.DeviceN() - 1
         UpdateMicLevel()
 
         'Enable the mixer changes using very very ugly code, for windows
@@ -60,6 +60,29 @@ Partial Public Class frmPlayer
 
         Update_GlobalPresetsList()
 
+    End Sub
+
+    Private Sub TimerWelcome_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerWelcome.Tick
+        ' Runs once after the start: Setup opens on the first run, then the library scan begins.
+        TimerWelcome.Enabled = False
+        If App.FirstTimeRun Then SettingsMenu_Click(Nothing, Nothing)
+        frmAudioLibraryOBJ.ScanNewFiles()
+    End Sub
+
+    Private Sub UpdateMicLevel() Handles PbMicX1.MicVolumeChange, PbMicX1.MicMuteChange
+        LockMicStatusChange = True
+        HScrMicLevel.Value = UTIL_FixValue(PbMicX1.MicVolume, 0, HScrMicLevel.Maximum)
+        ChkMicMute.Checked = (PbMicX1.MicMute = pbMicX.pb_MUTE_STATE.On_Renamed)
+        Label16.Text = CInt(PbMicX1.MicVolume / 65535 * 100) & "%"
+        LockMicStatusChange = False
+    End Sub
+
+    Private Sub HScrMicLevel_Scroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HScrMicLevel.Scroll
+        If LockMicStatusChange = False Then PbMicX1.MicVolume = HScrMicLevel.Value
+    End Sub
+
+    Private Sub ChkMicMute_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkMicMute.CheckedChanged
+        If LockMicStatusChange = False Then PbMicX1.MicMute = IIf(ChkMicMute.Checked, pbMicX.pb_MUTE_STATE.On_Renamed, pbMicX.pb_MUTE_STATE.Off)
     End Sub
 
     Private Sub ProjectEvents_MusicFileChanged() Handles ProjectEvents.MusicFileChanged
@@ -159,6 +182,14 @@ Partial Public Class frmPlayer
 
     End Sub
 
+    Private Sub TimerRMSLevel_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TimerRMSLevel.Tick
+        ' -100..0 dB onto the meters' 0..400 scale.
+        Dim VoiceRMS As Integer = Project.GetVoiceRMS()
+        Dim MusicRMS As Integer = Project.GetMusicRMS()
+        VuMeterVoice.Value = UTIL_FixValue((Get_dB_From_int16RMS(VoiceRMS, VoiceRMS) + 100) * 4, 0, 400)
+        VuMeterMusic.Value = UTIL_FixValue((Get_dB_From_int16RMS(MusicRMS, MusicRMS) + 100) * 4, 0, 400)
+    End Sub
+
     Private Sub HScrollBar1_Scroll(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ScrollEventArgs) Handles HScrollBar1.Scroll
         If HScrollBar1_LockCounter = 0 Then
             TimeDisplay.Text = UTIL_GetTimeDisplay(HScrollBar1.Value)
@@ -198,6 +229,14 @@ Partial Public Class frmPlayer
     Private Sub HScrollBar1_Unlock()
         HScrollBar1_LockCounter -= 1
         If HScrollBar1_LockCounter < 0 Then HScrollBar1_LockCounter = 0
+    End Sub
+
+    Private Sub PictureBoxRecMap_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PictureBoxRecMap.Paint
+        ' Each take is a bar from its StartTime over its Length, on the position bar's scale.
+        Dim Scale As Double = PictureBoxRecMap.ClientSize.Width / (HScrollBar1.Maximum - HScrollBar1.LargeChange + 1)
+        For Each VFile As VoiceFileClass In Project.VoiceFileList.GetFileCollection
+            e.Graphics.FillRectangle(Brushes.Red, CInt(VFile.StartTime * Scale), 0, Math.Max(1, CInt(VFile.Length * Scale)), PictureBoxRecMap.ClientSize.Height)
+        Next
     End Sub
 
     Private Sub BtnRec_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRec.Click
@@ -413,6 +452,34 @@ Partial Public Class frmPlayer
         Project.FileChanged = True
     End Sub
 
+    Private Sub CheckBoxSolo_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CheckBox6.CheckedChanged, CheckBox7.CheckedChanged
+        If LockSoloCheckbox Then Exit Sub
+        ' Checking one solo box unchecks the other.
+        LockSoloCheckbox = True
+        If sender Is CheckBox6 And CheckBox6.Checked Then CheckBox7.Checked = False
+        If sender Is CheckBox7 And CheckBox7.Checked Then CheckBox6.Checked = False
+        LockSoloCheckbox = False
+
+        If CheckBox6.Checked Then
+            Project.SoloChannel(ProjectClass.SoloChannelPar_ENUM.Voice)
+        ElseIf CheckBox7.Checked Then
+            Project.SoloChannel(ProjectClass.SoloChannelPar_ENUM.Music)
+        Else
+            Project.SoloChannel(ProjectClass.SoloChannelPar_ENUM.None)
+        End If
+    End Sub
+
+    Private Sub RadioButtonBoost_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RadioButton1.Click, RadioButton2.Click, RadioButton3.Click, RadioButton4.Click, RadioButton5.Click, RadioButton6.Click, RadioButton7.Click
+        ' The clicked button's Tag is the voice gain in dB.
+        Project.VoiceGainDB = CInt(sender.Tag)
+        Project.FileChanged = True
+    End Sub
+
+    Private Sub TrkBarVolume_Scroll(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TrkBarVolume.Scroll
+        ProjectModule.MainVolume = TrkBarVolume.Value
+        Project.MainLevel = ProjectModule.MainVolume
+    End Sub
+
     Private Sub ComboMusicEQ_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboMusicEQ.SelectedIndexChanged
         Dim temp As String = ComboMusicEQ.SelectedItem
 
@@ -582,6 +649,26 @@ Finished:
         frmAudioLibraryOBJ.Visible = True
     End Sub
 
+    ''' <summary>
+    ''' Opens a library song: its default project when DefaultProjectName names a project file in
+    ''' DefaultProjectPath, else a new default project with the song.
+    ''' </summary>
+    Public Sub OpenLibrarySong(ByVal FilePath As String)
+        If IsPlaying Or IsRecording Then
+            BtnStop_Click(Nothing, Nothing)
+        End If
+        If SaveProject_Continue() = False Then Exit Sub
+
+        Dim Song As AudioLibraryFileHolder = AudioLibrary.AudioFilesList(FilePath)
+        Dim ProjectFile As String = UTIL_GetAbsolutePath(My.Settings.DefaultProjectPath) & "\" & Song.DefaultProjectName
+        If Song.DefaultProjectName <> "" AndAlso Dir(ProjectFile, FileAttribute.Normal) <> "" Then
+            If LoadProject(ProjectFile) Then Exit Sub
+        End If
+        CreateNewProject()
+        Project.MusicFile = FilePath
+        Project.AudioLibrarySettings.IsDefaultProject = True
+    End Sub
+
     Private Sub SettingsMenu_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SettingsToolStripMenuItem.Click
         If IsPlaying Or IsRecording Then
             BtnStop_Click(Nothing, Nothing)
@@ -601,6 +688,46 @@ Finished:
 
     Private Sub BtnRedo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton7.Click
         Project.Redo()
+    End Sub
+
+    Private Sub ClearRecordedData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearRecordedDataToolStripMenuItem.Click
+        Project.ClearRecordedData()
+    End Sub
+
+    Private Sub BtnExportWMA_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton3.Click
+        ' A second click while an export runs cancels it.
+        If ExportDialogShown Then
+            Project.CancelExport = True
+            Exit Sub
+        End If
+        If IsPlaying Or IsRecording Then
+            BtnStop_Click(Nothing, Nothing)
+        End If
+
+        SaveFileDialog1.Title = "Export to WMA"
+        SaveFileDialog1.AddExtension = True
+        SaveFileDialog1.DefaultExt = "wma"
+        SaveFileDialog1.Filter = "Windows Media Audio" & "|*.wma"
+        SaveFileDialog1_OkPressed = False
+        SaveFileDialog1.RestoreDirectory = True
+        SaveFileDialog1.ShowDialog()
+
+        If SaveFileDialog1.FileName <> "" And SaveFileDialog1_OkPressed = True Then
+            ExportDialogShown = True
+            If Project.ExportToWMA(SaveFileDialog1.FileName) = False Then
+                MsgBox("Error exporting file", MsgBoxStyle.Critical, Nothing)
+            End If
+            ExportDialogShown = False
+        End If
+    End Sub
+
+    Private Sub Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles HelpToolStripMenuItem.Click
+        MsgBox("Open a song in File information, press Rec to sing over it and Stop to end the take." & vbCrLf & _
+               "Voice FX and Mix change how the takes and the music sound; Wma exports the mix.", MsgBoxStyle.Information, "Help")
+    End Sub
+
+    Private Sub About_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutToolStripMenuItem.Click
+        MsgBox(My.Application.Info.Title & " " & My.Application.Info.Version.ToString, MsgBoxStyle.Information, "About")
     End Sub
 
     Private Sub Update_GlobalPresetsList()

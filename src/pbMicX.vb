@@ -104,22 +104,8 @@ Imports System.Runtime.InteropServices
 
     ' API Function Declarations
     ' =========================
-    Private Declare Function mixerClose Lib "winmm.dll" (ByVal hmx As Integer) As Integer
-    Private Declare Function mixerGetDevCaps Lib "winmm.dll" Alias "mixerGetDevCapsA" (ByVal uMxId As Integer, ByRef pmxcaps As MIXERCAPS, ByVal cbmxcaps As Integer) As Integer
-    Private Declare Function mixerGetControlDetails Lib "winmm.dll" Alias "mixerGetControlDetailsA" (ByVal hmxobj As Integer, ByRef pMxcd As MIXERCONTROLDETAILS, ByVal fdwDetails As Integer) As Integer
-    Private Declare Function mixerGetLineControls Lib "winmm.dll" Alias "mixerGetLineControlsA" (ByVal hmxobj As Integer, ByRef pmxlc As MIXERLINECONTROLS, ByVal fdwControls As Integer) As Integer
-    Private Declare Function mixerGetLineInfo Lib "winmm.dll" Alias "mixerGetLineInfoA" (ByVal hmxobj As Integer, ByRef pmxl As MIXERLINE, ByVal fdwInfo As Integer) As Integer
-    Private Declare Function mixerOpen Lib "winmm.dll" (ByRef phmx As Integer, ByVal uMxId As Integer, ByVal dwCallback As Integer, ByVal dwInstance As Integer, ByVal fdwOpen As Integer) As Integer
-    Private Declare Function mixerSetControlDetails Lib "winmm.dll" (ByVal hmxobj As Integer, ByRef pMxcd As MIXERCONTROLDETAILS, ByVal fdwDetails As Integer) As Integer
 
 
-    ''' <summary>
-    ''' Handles and pointers are passed as Integer, so these declarations match only a 32-bit
-    ''' process.
-    ''' </summary>
-    Private Declare Function GlobalAlloc Lib "kernel32" (ByVal wFlags As Integer, ByVal dwBytes As Integer) As Integer
-    Private Declare Function GlobalLock Lib "kernel32" (ByVal hMem As Integer) As Integer
-    Private Declare Function GlobalFree Lib "kernel32" (ByVal hMem As Integer) As Integer
 
     Private Const MAXPNAMELEN As Short = 32
     Private Const MIXER_SHORT_NAME_CHARS As Short = 16

@@ -1,0 +1,75 @@
+Imports System.Runtime.InteropServices
+
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+''' <summary>Starts and closes the program as a user would, and makes test audio with ffmpeg.</summary>
+Public Class TestProgram
+    Public Shared ReadOnly Home As String = Environment.GetFolderPath(Environment.SpecialFolder.Personal)
+    Public Shared ReadOnly Media As String = IO.Path.Combine(IO.Path.GetTempPath(), "evdetra-test-media")
+
+    Shared Sub New()
+        ' HOME is the runsettings' own folder: each run starts without settings or library.
+        For Each Folder As String In {IO.Path.Combine(Home, ".config", "EvdeTra"), IO.Path.Combine(Home, "EvdeTra"), Media}
+            If IO.Directory.Exists(Folder) Then IO.Directory.Delete(Folder, True)
+        Next
+        IO.Directory.CreateDirectory(Media)
+    End Sub
+
+    ''' <summary>Opens frmPlayer (its Load runs Main) unless it is open.</summary>
+    Public Shared Sub Start()
+        If frmPlayerOBJ IsNot Nothing AndAlso Not frmPlayerOBJ.IsDisposed Then Exit Sub
+        ClosingApplicationFlag = False
+        Dim f As New frmPlayer
+        f.Show()
+        Pump(0.2)
+    End Sub
+
+    Public Shared Sub Close()
+        frmPlayerOBJ.Close()
+        Pump(0.2)
+    End Sub
+
+    Public Shared Sub Pump(ByVal Seconds As Double)
+        Dim Until As Date = Now.AddSeconds(Seconds)
+        Do
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop While Now < Until
+    End Sub
+
+    ''' <summary>A song made by ffmpeg from a lavfi source, with optional title and artist tags.</summary>
+    Public Shared Function MakeSong(ByVal Name As String, ByVal Seconds As Double, Optional ByVal Source As String = "sine=frequency=440", Optional ByVal Title As String = "", Optional ByVal Artist As String = "", Optional ByVal Filter As String = "") As String
+        Dim FilePath As String = IO.Path.Combine(Media, Name)
+        Dim Args As String = "-v quiet -y -f lavfi -i " & Source & ":duration=" & Seconds & " -ar 44100 -ac 2"
+        If Filter <> "" Then Args &= " -af """ & Filter & """"
+        If Title <> "" Then Args &= " -metadata title=""" & Title & """ -metadata artist=""" & Artist & """"
+        Dim p As Process = Process.Start(New ProcessStartInfo("ffmpeg", Args & " """ & FilePath & """") With {.UseShellExecute = False})
+        p.WaitForExit()
+        Return FilePath
+    End Function
+
+    ''' <summary>The file's 16-bit samples, decoded through the audio engine.</summary>
+    Public Shared Function ReadSamples(ByVal FilePath As String) As Short()
+        Dim h As Integer = BASS_StreamCreateFileEX(0, FilePath, 0, 0, BASS_STREAM_DECODE)
+        Return ReadChannel(h, BASS_ChannelGetLength(h, 0))
+    End Function
+
+    Public Shared Function ReadChannel(ByVal Handle As Integer, ByVal Length As Integer) As Short()
+        Dim p As IntPtr = Marshal.AllocHGlobal(Length)
+        Dim n As Integer = BASS_ChannelGetData(Handle, p, Length)
+        Dim s(Math.Max(n, 0) \ 2 - 1) As Short
+        Marshal.Copy(p, s, 0, s.Length)
+        Marshal.FreeHGlobal(p)
+        Return s
+    End Function
+
+    ''' <summary>RMS of the samples from second From to second Till (stereo, 44100 Hz).</summary>
+    Public Shared Function RMS(ByVal s() As Short, ByVal From As Double, ByVal Till As Double) As Double
+        Dim Sum As Double = 0, Count As Integer = 0
+        For i As Integer = CInt(From * 88200) To Math.Min(s.Length, CInt(Till * 88200)) - 1
+            Sum += CDbl(s(i)) * s(i)
+            Count += 1
+        Next
+        Return Math.Sqrt(Sum / Math.Max(Count, 1))
+    End Function
+End Class
