@@ -15,9 +15,13 @@ Public Class TestProgram
         IO.Directory.CreateDirectory(Media)
     End Sub
 
-    ''' <summary>Opens frmPlayer (its Load runs Main) unless it is open.</summary>
+    ''' <summary>Opens frmPlayer anew (its Load runs Main); a running one is closed first, its changes dropped.</summary>
     Public Shared Sub Start()
-        If frmPlayerOBJ IsNot Nothing AndAlso Not frmPlayerOBJ.IsDisposed Then Exit Sub
+        If frmPlayerOBJ IsNot Nothing AndAlso Not frmPlayerOBJ.IsDisposed Then
+            Project.FileChanged = False
+            Project.NewRecordingAdded = False
+            Close()
+        End If
         ClosingApplicationFlag = False
         Dim f As New frmPlayer
         f.Show()
