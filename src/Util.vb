@@ -270,12 +270,13 @@ Public Class Util_GetFilesClass
     Private DirList As New Collection
 
     ''' <summary>
-    ''' Subfolders are collected first, then each is searched for files matching the Extension
-    ''' pattern. Folders that cannot be read are skipped.
+    ''' The folder and its subfolders are collected first, then each is searched for files matching
+    ''' the Extension pattern. Folders that cannot be read are skipped.
     ''' </summary>
     Public Sub GetFiles(ByVal DirPath As String, ByVal Extension As String)
         Me.FilesResult.Clear()
         Me.DirList.Clear()
+        Me.DirList.Add(DirPath)
         Me.GetFolders(DirPath)
 
         Dim wCollection As System.Collections.ObjectModel.ReadOnlyCollection(Of String)

@@ -25,7 +25,8 @@ Public Class TestProgram
         ClosingApplicationFlag = False
         Dim f As New frmPlayer
         f.Show()
-        Pump(0.2)
+        ' Past the welcome timer, which opens Setup on the first run and starts the library scan.
+        Pump(1.3)
     End Sub
 
     Public Shared Sub Close()
