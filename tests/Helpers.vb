@@ -1,4 +1,5 @@
 Imports System.Runtime.InteropServices
+Imports System.Collections.Generic
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -76,5 +77,39 @@ Public Class TestProgram
             Count += 1
         Next
         Return Math.Sqrt(Sum / Math.Max(Count, 1))
+    End Function
+End Class
+
+''' <summary>Answers the next file dialog with a file name, as a user typing it and pressing Save.</summary>
+Public Class FileDialogAnswer
+    Private WithEvents Clock As New Timer With {.Interval = 200}
+    Private ReadOnly FileName As String
+
+    Public Sub New(ByVal wFileName As String)
+        FileName = wFileName
+        Clock.Start()
+    End Sub
+
+    Private Sub Clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clock.Tick
+        For Each f As Form In Application.OpenForms
+            Dim Controls As List(Of Control) = AllControls(f)
+            Dim Name As ComboBox = Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
+            Dim Save As Button = Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
+            If Name IsNot Nothing And Save IsNot Nothing Then
+                Clock.Stop()
+                Name.Text = FileName
+                Save.PerformClick()
+                Exit Sub
+            End If
+        Next
+    End Sub
+
+    Private Shared Function AllControls(ByVal Parent As Control) As List(Of Control)
+        Dim List As New List(Of Control)
+        For Each c As Control In Parent.Controls
+            List.Add(c)
+            List.AddRange(AllControls(c))
+        Next
+        Return List
     End Function
 End Class
