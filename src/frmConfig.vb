@@ -14,7 +14,7 @@ Public Class frmConfig
     End Sub
 
     Private Sub frmConfig_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        SetScanDirs(App.LibraryScanFolders)
+        SetScanDirs(AudioLibrary.GetScanDirsString())
 
         Dim i As Integer = 1
         Dim wDevInfo As BASS_DEVICEINFO

@@ -308,6 +308,8 @@ Public Module BASSMain
                     ElseIf c.Playing AndAlso Started AndAlso OutInit(c.Device) Then
                         AddScaled(sum, c.Read(n), c.Volume)
                         playing = True
+                        ' A file that has played to its end stops.
+                        If c.Data IsNot Nothing AndAlso c.Pos >= c.Data.Length Then c.Playing = False
                     End If
                 Next
                 Dim outName As String = Environment.GetEnvironmentVariable("BASS_STUB_OUTPUT")

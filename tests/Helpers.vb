@@ -94,7 +94,7 @@ Public Class FileDialogAnswer
         For Each f As Form In Application.OpenForms
             Dim Controls As List(Of Control) = AllControls(f)
             Dim Name As ComboBox = Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-            Dim Save As Button = Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save")
+            Dim Save As Button = Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save" Or b.Text.Replace("&", "") = "Open")
             If Name IsNot Nothing And Save IsNot Nothing Then
                 Clock.Stop()
                 Name.Text = FileName
@@ -112,4 +112,23 @@ Public Class FileDialogAnswer
         Next
         Return List
     End Function
+End Class
+
+''' <summary>Presses Enter on the next message box.</summary>
+Public Class MessageAnswer
+    Private WithEvents Clock As New Timer With {.Interval = 300}
+
+    Public Sub New()
+        Clock.Start()
+    End Sub
+
+    Private Sub Clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clock.Tick
+        For Each f As Form In Application.OpenForms
+            If f.GetType().Name = "MessageBoxForm" Then
+                Clock.Stop()
+                f.AcceptButton.PerformClick()
+                Exit Sub
+            End If
+        Next
+    End Sub
 End Class

@@ -9,6 +9,8 @@ Public Class ProgramTests
         Assert.Equal("", Project.MusicFile)
         Assert.NotNull(frmAudioLibraryOBJ)
         Assert.Contains(FXEQClass.EmptyPresetName, frmPlayerOBJ.ComboEQPreset.Items.Cast(Of String))
+        ' The mic level tab is only kept where the OS major version is 5 or less.
+        Assert.Equal(Environment.OSVersion.Version.Major <= 5, frmPlayerOBJ.TabControl1.TabPages.Contains(frmPlayerOBJ.TabPage5))
 
         TestProgram.Close()
         Assert.True(IO.File.Exists(UTIL_GetAbsolutePath(Global.EvdeTra.My.MySettings.Default.IniPath)))
@@ -17,6 +19,78 @@ Public Class ProgramTests
 End Class
 
 Public Class PlayerFormTests
+
+    <Fact>
+    Public Sub OpenSongButton_ShowsTitleAndArtist_AndTheScrollBarSpansTheSong()
+        TestProgram.Start()
+        Dim Song As String = TestProgram.MakeSong("open.mp3", 12, Title:="Open Me", Artist:="Opener")
+        Dim Answer As New FileDialogAnswer(Song)
+        frmPlayerOBJ.Button7.PerformClick()
+        Assert.Equal(Song, Project.MusicFile)
+        Assert.Equal("Open Me", frmPlayerOBJ.LabelSong1.Text)
+        Assert.Equal("Opener", frmPlayerOBJ.LabelArtist1.Text)
+        Assert.Equal(12, frmPlayerOBJ.HScrollBar1.Maximum - frmPlayerOBJ.HScrollBar1.LargeChange)
+    End Sub
+
+    <Fact>
+    Public Sub PlayForwardRewindStop_MoveThroughTheSong_AndTheMetersShowItsLevel()
+        TestProgram.Start()
+        Project.MusicFile = TestProgram.MakeSong("transport.mp3", 30)
+        frmPlayerOBJ.BtnPlay.PerformClick()
+        TestProgram.Pump(0.5)
+        Assert.InRange(frmPlayerOBJ.VuMeterMusic.Value, 200, 400)
+        frmPlayerOBJ.BtnForward.PerformClick()
+        TestProgram.Pump(0.3)
+        Assert.InRange(Project.Player.GetCurTime(), 10, 12)
+        frmPlayerOBJ.BtnRewind.PerformClick()
+        TestProgram.Pump(0.3)
+        Assert.InRange(Project.Player.GetCurTime(), 0, 1)
+        frmPlayerOBJ.BtnStop.PerformClick()
+        Assert.True(frmPlayerOBJ.BtnPlay.Enabled And Not frmPlayerOBJ.TimerPlayback.Enabled)
+    End Sub
+
+    <Fact>
+    Public Sub GlobalPreset_SavedUnderANameLoadsBackIntoTheVoiceFX()
+        TestProgram.Start()
+        Project.VoiceFX.Reverb.Enabled = True
+        Project.VoiceFX.Reverb.sfReverbTime = 1800
+        frmPlayerOBJ.ComboGlobalPresets.Text = "Hall"
+        frmPlayerOBJ.ToolStripSplitButton2.PerformButtonClick()
+        Assert.Contains("Hall", frmPlayerOBJ.ComboGlobalPresets.Items.Cast(Of String))
+
+        Project.VoiceFX.Reverb.Enabled = False
+        Project.VoiceFX.Reverb.sfReverbTime = 500
+        frmPlayerOBJ.ToolStripButton4.PerformClick()
+        Assert.True(Project.VoiceFX.Reverb.Enabled)
+        Assert.Equal(1800, frmPlayerOBJ.HScrReverbSize.Value)
+        Assert.True(frmPlayerOBJ.ChkReverb.Checked)
+    End Sub
+
+    <Fact>
+    Public Sub Setup_ListsTheDevicesAndTheLibrarysFolders_AndOkKeepsTheChoice()
+        TestProgram.Start()
+        AudioLibrary.SetScanDirs("|" & TestProgram.Media & "/a|" & TestProgram.Media & "/b")
+        frmPlayerOBJ.SettingsToolStripMenuItem.PerformClick()
+        Dim Setup As frmConfig = Application.OpenForms.OfType(Of frmConfig).Last()
+        Assert.Equal({TestProgram.Media & "/a", TestProgram.Media & "/b"}, Setup.ListBox1.Items.Cast(Of String))
+        Assert.Equal(1, Setup.ListBox3.Items.Count)
+        Assert.Equal(0, Setup.ListBox2.SelectedIndex)
+
+        Environment.SetEnvironmentVariable("BASS_STUB_INPUT", TestProgram.MakeSong("setup.wav", 3))
+        Setup.BtnTestInput.PerformClick()
+        TestProgram.Pump(0.5)
+        Assert.True(Setup.RecTestTimer.Enabled)
+        Environment.SetEnvironmentVariable("BASS_STUB_INPUT", Nothing)
+
+        Setup.TabControl1.SelectedTab = Setup.TabPage2
+        Setup.ListBox1.SelectedIndex = 0
+        Setup.btn_Delete.PerformClick()
+        Dim Answer As New MessageAnswer()
+        Setup.btn_OK.PerformClick()
+        Assert.Equal("|" & TestProgram.Media & "/b", AudioLibrary.GetScanDirsString())
+        Assert.Equal(Setup.ListBox3.Items(0), App.AudioSettings.DeviceName)
+        Assert.True(Setup.IsDisposed)
+    End Sub
 
     <Fact>
     Public Sub SoloVoice_SilencesTheMusicWhilePlaying_AndUncheckingBringsItBack()
@@ -45,6 +119,8 @@ Public Class PlayerFormTests
         Assert.True(frmPlayerOBJ.ToolStripButton6.Enabled)
         frmPlayerOBJ.ToolStripButton6.PerformClick()
         Assert.Equal(1, Project.VoiceFileList.GetFileCollection.Count)
+        frmPlayerOBJ.ToolStripButton7.PerformClick()
+        Assert.Equal(0, Project.VoiceFileList.GetFileCollection.Count)
     End Sub
 
     <Fact>
