@@ -1,5 +1,3 @@
-Imports System.Collections.Generic
-
 ''' <summary>
 ''' One effect. It is applied to at most one stream at a time; UpdateFXSettings sets its current
 ''' parameters on that stream's effect and does nothing while it is not applied.

@@ -4,7 +4,6 @@
 ' The devices are stand-ins (no sound card): output device 1 discards what plays, or appends it as
 ' raw PCM to the file named by BASS_STUB_OUTPUT; recording device 0 gives silence, or the decoded
 ' file named by BASS_STUB_INPUT.
-Imports System.Collections.Generic
 Imports System.Collections.Concurrent
 Imports System.Runtime.InteropServices
 

@@ -1,5 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports System.Collections.Generic
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
