@@ -127,7 +127,7 @@ Friend Class BassChannel
     Public FilePath As String
     Public Pos As Integer
     Public Queue As List(Of Byte)
-    Public IsRecord, IsMixer, IsDecode, Playing, Paused, Recording As Boolean
+    Public IsMixer, IsDecode, Playing, Paused, Recording As Boolean
     Public InputPos As Integer
     Public Sources As New List(Of BassChannel)
     Public Mixer As BassChannel
@@ -442,7 +442,7 @@ Public Module BASSMain
             InputData = If(String.IsNullOrEmpty(input), Nothing, Decode(UnixPath(input)))
         End If
         SyncLock Lock
-            Return Add(New BassChannel With {.IsRecord = True, .Recording = True, .Queue = New List(Of Byte)})
+            Return Add(New BassChannel With {.Recording = True, .Queue = New List(Of Byte)})
         End SyncLock
     End Function
 #End Region
@@ -727,6 +727,7 @@ End Module
 
 Public Module TAGS
     Private LastTag As IntPtr
+    Private ReadOnly Names As New Dictionary(Of String, String) From {{"TITL", "title"}, {"ARTI", "artist"}, {"ALBM", "album"}, {"GNRE", "genre"}, {"YEAR", "date"}, {"CMNT", "comment"}, {"TRCK", "track"}, {"COMP", "composer"}, {"COPY", "copyright"}}
 
     ''' <summary>Expands the format's %TITL-style fields and %IFV2(a,b,c) from the stream's file tags.</summary>
     Public Function TAGS_Read(ByVal handle As Integer, ByVal fmt As String) As IntPtr
@@ -750,7 +751,6 @@ Public Module TAGS
     End Function
 
     Private Function Expand(ByVal tags As Dictionary(Of String, String), ByVal fmt As String, ByRef pos As Integer, ByVal stops As String) As String
-        Dim names As New Dictionary(Of String, String) From {{"TITL", "title"}, {"ARTI", "artist"}, {"ALBM", "album"}, {"GNRE", "genre"}, {"YEAR", "date"}, {"CMNT", "comment"}, {"TRCK", "track"}, {"COMP", "composer"}, {"COPY", "copyright"}}
         Dim result As String = ""
         While pos < fmt.Length AndAlso stops.IndexOf(fmt(pos)) < 0
             If String.CompareOrdinal(fmt, pos, "%IFV2(", 0, 6) = 0 Then
@@ -761,9 +761,9 @@ Public Module TAGS
                     pos += 1
                 Next
                 result &= If(Trim(args(0)) <> "", args(1), args(2))
-            ElseIf fmt(pos) = "%"c AndAlso pos + 5 <= fmt.Length AndAlso names.ContainsKey(fmt.Substring(pos + 1, 4)) Then
+            ElseIf fmt(pos) = "%"c AndAlso pos + 5 <= fmt.Length AndAlso Names.ContainsKey(fmt.Substring(pos + 1, 4)) Then
                 Dim value As String = Nothing
-                tags.TryGetValue(names(fmt.Substring(pos + 1, 4)), value)
+                tags.TryGetValue(Names(fmt.Substring(pos + 1, 4)), value)
                 result &= value
                 pos += 5
             Else
