@@ -559,7 +559,7 @@ Public Module BASSMain
             Dim c As BassChannel = Find(handle)
             If c Is Nothing Then Return 0
             If c.Data Is Nothing Then Return Fail(BASS_ERROR_NOTAVAIL)
-            c.Pos = Math.Max(0, Math.Min(c.Data.Length, pos)) \ 4 * 4
+            c.Pos = (Math.Max(0, Math.Min(c.Data.Length, pos)) \ 4) * 4
         End SyncLock
         Return 1
     End Function

@@ -35,18 +35,27 @@ Public Class PlayerFormTests
     <Fact>
     Public Sub PlayForwardRewindStop_MoveThroughTheSong_AndTheMetersShowItsLevel()
         TestProgram.Start()
-        Project.MusicFile = TestProgram.MakeSong("transport.mp3", 30)
+        ' Silent for the first 10 s, then the tone: the music meter tells which part plays.
+        Project.MusicFile = TestProgram.MakeSong("transport.wav", 30, Filter:="volume=0:enable='lt(t,10)'")
         frmPlayerOBJ.BtnPlay.PerformClick()
         TestProgram.Pump(0.5)
-        Assert.InRange(frmPlayerOBJ.VuMeterMusic.Value, 200, 400)
+        Assert.Equal(0, frmPlayerOBJ.VuMeterMusic.Value)
         frmPlayerOBJ.BtnForward.PerformClick()
-        TestProgram.Pump(0.3)
+        TestProgram.Pump(0.5)
         Assert.InRange(Project.Player.GetCurTime(), 10, 12)
+        Assert.InRange(frmPlayerOBJ.VuMeterMusic.Value, 200, 400)
         frmPlayerOBJ.BtnRewind.PerformClick()
         TestProgram.Pump(0.3)
         Assert.InRange(Project.Player.GetCurTime(), 0, 1)
         frmPlayerOBJ.BtnStop.PerformClick()
         Assert.True(frmPlayerOBJ.BtnPlay.Enabled And Not frmPlayerOBJ.TimerPlayback.Enabled)
+
+        ' Forward while stopped, then Play, plays from the new place.
+        frmPlayerOBJ.BtnForward.PerformClick()
+        frmPlayerOBJ.BtnPlay.PerformClick()
+        TestProgram.Pump(0.5)
+        Assert.InRange(frmPlayerOBJ.VuMeterMusic.Value, 200, 400)
+        frmPlayerOBJ.BtnStop.PerformClick()
     End Sub
 
     <Fact>
