@@ -140,7 +140,7 @@ Partial Public Class frmPlayer
             Project.ResetPlayerOBJ()
             Util_SetRecControlsStatus(True)
             TabControl1.SelectedTab = prevTabPage
-        Else
+        ElseIf IsPlaying Then
             Project.Player.Stop()
             Project.ResetPlayerOBJ()
         End If

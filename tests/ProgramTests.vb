@@ -59,6 +59,20 @@ Public Class PlayerFormTests
     End Sub
 
     <Fact>
+    Public Sub Stop_WithNothingPlaying_LeavesTheProgramAbleToPlay()
+        TestProgram.Start()
+        Project.MusicFile = TestProgram.MakeSong("stop.mp3", 10)
+        frmPlayerOBJ.BtnStop.PerformClick()
+        frmPlayerOBJ.BtnPlay.PerformClick()
+        frmPlayerOBJ.BtnStop.PerformClick()
+        frmPlayerOBJ.BtnStop.PerformClick()
+        frmPlayerOBJ.BtnPlay.PerformClick()
+        TestProgram.Pump(0.5)
+        Assert.InRange(frmPlayerOBJ.VuMeterMusic.Value, 200, 400)
+        frmPlayerOBJ.BtnStop.PerformClick()
+    End Sub
+
+    <Fact>
     Public Sub GlobalPreset_SavedUnderANameLoadsBackIntoTheVoiceFX()
         TestProgram.Start()
         Project.VoiceFX.Reverb.Enabled = True
