@@ -558,8 +558,9 @@ Public Class ProjectClass
             If IsNumeric(System.IO.Path.GetFileNameWithoutExtension(fFile)) Then
                 FileFound = False
                 For Each UsedFile In FilesInList
-                    ' Paths are compared without regard to case, as Windows file names are.
-                    If LCase(fFile) = LCase(UsedFile) Then
+                    ' Paths are compared without regard to case, as Windows file names are, nor to
+                    ' which separator each side uses.
+                    If LCase(fFile).Replace("\", "/") = LCase(UsedFile).Replace("\", "/") Then
                         FileFound = True
                         Exit For
                     End If

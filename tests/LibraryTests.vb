@@ -86,6 +86,9 @@ Public Class LibraryTests
         frmPlayerOBJ.BtnStop.PerformClick()
         TestProgram.Close()
         Assert.True(IO.File.Exists(ProjectName))
+        ' A numbered take that the project does not list is left over; Open deletes it.
+        Dim LeftOver As String = ProjectName.Replace(ProjectsExtension, " - Audio/99.wma")
+        IO.File.WriteAllBytes(LeftOver, {0})
 
         TestProgram.Start()
         Dim Entry As AudioLibraryFileHolder = AudioLibrary.AudioFilesList(Song)
@@ -93,5 +96,7 @@ Public Class LibraryTests
         frmPlayerOBJ.OpenLibrarySong(Song)
         Assert.Equal(ProjectName, Project.ProjectFilename)
         Assert.Equal(1, Project.VoiceFileList.GetFileCollection.Count)
+        Assert.True(IO.File.Exists(Project.VoiceFileList.GetFileCollection(1).Filename))
+        Assert.False(IO.File.Exists(LeftOver))
     End Sub
 End Class
