@@ -31,7 +31,8 @@ Public Class frmAudioLibrary
         ListView1.Items.Clear()
         For Each Song As AudioLibraryFileHolder In AudioLibrary.AudioFilesList
             Dim Item As ListViewItem = ListView1.Items.Add(Song.Title)
-            Item.SubItems.AddRange(New String() {Song.Artist, Song.Album, Song.Year, Song.FilePath})
+            ' A field that the library file kept empty is Nothing, which AddRange would skip.
+            Item.SubItems.AddRange(New String() {Song.Artist & "", Song.Album & "", Song.Year & "", Song.FilePath})
             Item.Tag = Song.FilePath
         Next
         ListView1.EndUpdate()

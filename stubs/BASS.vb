@@ -735,7 +735,7 @@ Public Module TAGS
         If c Is Nothing OrElse c.FilePath Is Nothing Then Return IntPtr.Zero
         If c.Tags Is Nothing Then
             c.Tags = New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
-            Dim p As Process = StartTool("ffprobe", "-v quiet -show_entries format_tags -of default=nw=1 """ & c.FilePath & """", False)
+            Dim p As Process = StartTool("ffprobe", "-v quiet -show_entries format_tags:stream_tags -of default=nw=1 """ & c.FilePath & """", False)
             For Each line As String In Split(p.StandardOutput.ReadToEnd(), vbLf)
                 Dim i As Integer = InStr(line, "=")
                 If line.StartsWith("TAG:") And i > 0 Then c.Tags(Mid(line, 5, i - 5)) = Mid(line, i + 1)

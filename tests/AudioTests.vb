@@ -15,6 +15,10 @@ Public Class AudioTests
         Dim Tags As New TagReaderClass(TestProgram.MakeSong("tagged.mp3", 1, Title:="Blue Moon", Artist:="The Singers"))
         Assert.Equal("Blue Moon", Tags.Title)
         Assert.Equal("The Singers", Tags.Artist)
+        ' Ogg keeps its tags in the stream, not in the container.
+        Dim OggTags As New TagReaderClass(TestProgram.MakeSong("tagged.ogg", 1, Title:="Ogg Moon", Artist:="Ogg Singers"))
+        Assert.Equal("Ogg Moon", OggTags.Title)
+        Assert.Equal("Ogg Singers", OggTags.Artist)
         Assert.Equal("Unknown", New TagReaderClass(TestProgram.Media & "/none.mp3").Title)
     End Sub
 

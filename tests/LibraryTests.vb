@@ -48,6 +48,12 @@ Public Class LibraryTests
         Assert.Equal("A title", Entry.Title)
         Assert.Equal("An artist", Entry.Artist)
         Assert.Equal("a.jsing project", Entry.DefaultProjectName)
+        ' The loaded entry has no album or year; its path still stands under File.
+        TestProgram.Start()
+        AudioLibrary.AudioFilesList.Clear()
+        AudioLibrary.AudioFilesList.Add(Entry, Entry.FilePath)
+        frmAudioLibraryOBJ.RefreshList()
+        Assert.Equal(Entry.FilePath, frmAudioLibraryOBJ.ListView1.Items(0).SubItems(frmAudioLibraryOBJ.ColumnFile.Index).Text)
 
         Library.SaveToFile(FileName, True)
         Dim Cleared As New AudioLibraryClass
