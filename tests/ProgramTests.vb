@@ -37,6 +37,8 @@ Public Class PlayerFormTests
         TestProgram.Start()
         ' Silent for the first 10 s, then the tone: the music meter tells which part plays.
         Project.MusicFile = TestProgram.MakeSong("transport.wav", 30, Filter:="volume=0:enable='lt(t,10)'")
+        ' Stop with nothing playing leaves the program running.
+        frmPlayerOBJ.BtnStop.PerformClick()
         frmPlayerOBJ.BtnPlay.PerformClick()
         TestProgram.Pump(0.5)
         Assert.Equal(0, frmPlayerOBJ.VuMeterMusic.Value)
@@ -50,22 +52,9 @@ Public Class PlayerFormTests
         frmPlayerOBJ.BtnStop.PerformClick()
         Assert.True(frmPlayerOBJ.BtnPlay.Enabled And Not frmPlayerOBJ.TimerPlayback.Enabled)
 
-        ' Forward while stopped, then Play, plays from the new place.
+        ' A second Stop changes nothing; Forward while stopped, then Play, plays from the new place.
+        frmPlayerOBJ.BtnStop.PerformClick()
         frmPlayerOBJ.BtnForward.PerformClick()
-        frmPlayerOBJ.BtnPlay.PerformClick()
-        TestProgram.Pump(0.5)
-        Assert.InRange(frmPlayerOBJ.VuMeterMusic.Value, 200, 400)
-        frmPlayerOBJ.BtnStop.PerformClick()
-    End Sub
-
-    <Fact>
-    Public Sub Stop_WithNothingPlaying_LeavesTheProgramAbleToPlay()
-        TestProgram.Start()
-        Project.MusicFile = TestProgram.MakeSong("stop.mp3", 10)
-        frmPlayerOBJ.BtnStop.PerformClick()
-        frmPlayerOBJ.BtnPlay.PerformClick()
-        frmPlayerOBJ.BtnStop.PerformClick()
-        frmPlayerOBJ.BtnStop.PerformClick()
         frmPlayerOBJ.BtnPlay.PerformClick()
         TestProgram.Pump(0.5)
         Assert.InRange(frmPlayerOBJ.VuMeterMusic.Value, 200, 400)
