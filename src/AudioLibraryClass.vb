@@ -92,7 +92,8 @@ Public Class AudioLibraryClass
                         Exit For
                     End If
                 Next
-                If CanAdd = True Then NewFiles.Add(file)
+                ' A file found again through an overlapping or nested scan folder is listed once.
+                If CanAdd = True AndAlso Not NewFiles.Contains(file) Then NewFiles.Add(file, file)
             Next
         Next
 
@@ -194,7 +195,7 @@ Public Class AudioLibraryClass
             Sfile(j).DefaultProjectName = ZeFile.DefaultProjectName
             Sfile(j).FilePath = ZeFile.FilePath
             Sfile(j).Title = ZeFile.Title
-            ' TrackNumber is not copied, so it comes back empty after a reload.
+            Sfile(j).TrackNumber = ZeFile.TrackNumber
             Sfile(j).Year = ZeFile.Year
             j += 1
         Next
@@ -251,6 +252,7 @@ Public Class AudioLibraryClass
                         .DefaultProjectName = Sfile(i).DefaultProjectName
                         .FilePath = Sfile(i).FilePath
                         .Title = Sfile(i).Title
+                        .TrackNumber = Sfile(i).TrackNumber
                         .Year = Sfile(i).Year
                     End With
                     Me.AudioFilesList.Add(ZeFile, ZeFile.FilePath)

@@ -141,38 +141,40 @@ Public Class ApplicationClass
                 Application.DoEvents()
                 reader.Read() 'Read the next xml node
             End While
+
+            ' Tags are matched case-insensitively and unknown elements are skipped. A repeated tag
+            ' keeps the last value read. A malformed file stops the reading with a message; the
+            ' values read up to there stay.
+            While reader.Read
+                If reader.NodeType = Xml.XmlNodeType.Element Then
+                    Select Case LCase(reader.Name)
+                        Case LCase("LibraryScanFolders") : LibraryScanFolders = reader.ReadString()
+                        Case LCase("LibraryColumns")
+                            LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
+                            LibaryListView_Settings.LoadFromFile(reader, "LibraryColumns")
+                        Case LCase("Audio.InputDevice") : AudioSettings.RecDeviceName = reader.ReadString()
+                        Case LCase("Audio.OutputDevice") : AudioSettings.DeviceName = reader.ReadString()
+                        Case LCase("FirstTimeRun") : FirstTimeRun = Util.ReadBoolean(reader)
+
+                            'Form Settings
+                        Case LCase("Library.Left") : App.AudioLibraryFormSettings.Left = CInt(Util.ReadFloat(reader))
+                        Case LCase("Library.Top") : App.AudioLibraryFormSettings.Top = CInt(Util.ReadFloat(reader))
+                        Case LCase("Library.Width") : App.AudioLibraryFormSettings.Width = CInt(Util.ReadFloat(reader))
+                        Case LCase("Library.Height") : App.AudioLibraryFormSettings.Height = CInt(Util.ReadFloat(reader))
+                        Case LCase("Library.Visible") : App.AudioLibraryFormSettings.Visible = Util.ReadBoolean(reader)
+
+                        Case LCase("Player.Left") : App.PlayerFormSettings.Left = CInt(Util.ReadFloat(reader))
+                        Case LCase("Player.Top") : App.PlayerFormSettings.Top = CInt(Util.ReadFloat(reader))
+
+
+                    End Select
+                End If
+            End While
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, "LoadSettings error")
             Return False
         End Try
-
-        ' Tags are matched case-insensitively and unknown elements are skipped. A repeated tag
-        ' keeps the last value read.
-        While reader.Read
-            If reader.NodeType = Xml.XmlNodeType.Element Then
-                Select Case LCase(reader.Name)
-                    Case LCase("LibraryScanFolders") : LibraryScanFolders = reader.ReadString()
-                    Case LCase("LibraryColumns")
-                        LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
-                        LibaryListView_Settings.LoadFromFile(reader, "LibraryColumns")
-                    Case LCase("Audio.InputDevice") : AudioSettings.RecDeviceName = reader.ReadString()
-                    Case LCase("Audio.OutputDevice") : AudioSettings.DeviceName = reader.ReadString()
-                    Case LCase("FirstTimeRun") : FirstTimeRun = Util.ReadBoolean(reader)
-
-                        'Form Settings
-                    Case LCase("Library.Left") : App.AudioLibraryFormSettings.Left = CInt(Util.ReadFloat(reader))
-                    Case LCase("Library.Top") : App.AudioLibraryFormSettings.Top = CInt(Util.ReadFloat(reader))
-                    Case LCase("Library.Width") : App.AudioLibraryFormSettings.Width = CInt(Util.ReadFloat(reader))
-                    Case LCase("Library.Height") : App.AudioLibraryFormSettings.Height = CInt(Util.ReadFloat(reader))
-                    Case LCase("Library.Visible") : App.AudioLibraryFormSettings.Visible = Util.ReadBoolean(reader)
-
-                    Case LCase("Player.Left") : App.PlayerFormSettings.Left = CInt(Util.ReadFloat(reader))
-                    Case LCase("Player.Top") : App.PlayerFormSettings.Top = CInt(Util.ReadFloat(reader))
-
-
-                End Select
-            End If
-        End While
         reader.Close()
 
         Return True

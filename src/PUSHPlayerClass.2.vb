@@ -28,6 +28,7 @@ Public Class PUSHPlayerClass
     Private wMusicLevel As Integer
     Private wVoiceLevel As Integer
     Private VoiceGainDSPHandle As Integer
+    Private MusicLevelDSPHandle As Integer
     Private wVoiceGaindB As Integer
     Private vfPlayer As VoiceFilePUSHPlayer
     Public PlayVoiceFiles As Boolean = True
@@ -74,7 +75,9 @@ Public Class PUSHPlayerClass
             End If
             musicHandle = BASS_StreamCreateFileEX(0, value, 0, 0, 2228224)
             BASS_Mixer_StreamAddChannel(BassMixMusic, musicHandle, 0)
-            BASS_ChannelSetDSP(BassMixMusic, get_GetLevelDSP_memaddress(), 0, 10000)
+            ' The level DSP of the previous file is removed, so only one stays attached.
+            BASS_ChannelRemoveDSP(BassMixMusic, MusicLevelDSPHandle)
+            MusicLevelDSPHandle = BASS_ChannelSetDSP(BassMixMusic, get_GetLevelDSP_memaddress(), 0, 10000)
         End Set
     End Property
 
@@ -83,6 +86,8 @@ Public Class PUSHPlayerClass
             Return wMusicFilePlayer
         End Get
         Set(ByVal value As MusicFilePlayerClass)
+            ' The previous player's stream is released.
+            If wMusicFilePlayer IsNot Nothing Then BASS_StreamFree(wMusicFilePlayer.BassMixHandle)
             wMusicFilePlayer = value
             MusicFile() = value.FileName
         End Set

@@ -190,13 +190,14 @@ Public Class ProjectClass
 
         Recorder = New RecorderClassV2(WorkPath & "\" & AudioFileCounter & ".wma", App.AudioSettings.DeviceFreq, 2, App.AudioSettings.RecDeviceN)
         RecStartTime = StartTime
-        ' While recording, only the music is played back; RecordStop turns voice playback back on.
+        ' While recording, only the music is played back; RecordStop, or a failed recorder start,
+        ' turns voice playback back on.
         Player.PlayVoiceFiles = False
         Player.InitPlayback()
         ' Seek happens before Play so that the music and the new take start at StartTime together.
         Player.Seek(StartTime)
 
-        If Recorder.InitRecording() = False Then Exit Function
+        If Recorder.InitRecording() = False Then Player.PlayVoiceFiles = True : Exit Function
 
         Player.Play()
         Recorder.Start()
@@ -216,8 +217,9 @@ Public Class ProjectClass
         Recorder.Stop()
         Player.Stop()
 
-        'add current status to undo list
+        'add current status to undo list; a new take ends what could be redone
         UndoList.Push(VoiceFileList.GetCloneObj)
+        RedoList.Clear()
         RaiseEvent UndoUpdated()
 
         'add recorded audio file to project audio files list
@@ -250,7 +252,7 @@ Public Class ProjectClass
 
     Public Sub Redo()
         If RedoList.Count > 0 Then
-            ' Mirrors Undo. A new recording does not clear RedoList.
+            ' Mirrors Undo. A new recording clears RedoList.
             UndoList.Push(VoiceFileList)
             VoiceFileList = RedoList.Pop
             RaiseEvent UndoRedo_Action()
@@ -350,6 +352,8 @@ Public Class ProjectClass
 
         System.Runtime.InteropServices.Marshal.FreeHGlobal(BufferPtr)
 
+        VoiceFilePlayer.Stop()
+        BASSMain.BASS_StreamFree(VoiceFilePlayer.OutStream)
         BASSMain.BASS_StreamFree(MusicHandle)
         BASSMain.BASS_StreamFree(MusicMixHandle)
         BASSMain.BASS_StreamFree(VoiceMixHandle)
@@ -414,44 +418,46 @@ Public Class ProjectClass
                 System.Windows.Forms.Application.DoEvents()
                 xmlstream.Read()
             Loop
+
+            ' continue to read as long as we haven't gone past the <root> ... </root> element in this XML
+            Do While xmlstream.Read
+
+                ' If this is an element in the XML file, check to see if it is one we can handle
+                If xmlstream.NodeType = System.Xml.XmlNodeType.Element Then
+
+                    ' we have an <element> ... </element> section, what element is it?
+                    Select Case LCase(xmlstream.Name)
+                        Case LCase("MusicFile")
+                            wMusicFile = xmlstream.ReadString
+
+                        Case LCase("AudioFileCounter")
+                            ' ReadFloat's result is assigned to Integer fields, so it is rounded.
+                            AudioFileCounter = ReadFloat(xmlstream)
+                        Case LCase("MusicLevel")
+                            wMusicLevel = ReadFloat(xmlstream)
+                        Case LCase("VoiceLevel")
+                            wVoiceLevel = ReadFloat(xmlstream)
+                        Case LCase("AudioLibrarySettings.isDefaultProject")
+                            AudioLibrarySettings.IsDefaultProject = ReadBoolean(xmlstream)
+
+                        Case LCase("VoiceFX")
+                            VoiceFX.LoadSettings(xmlstream, "VoiceFX")
+                        Case LCase("MusicFX")
+                            MusicFX.LoadSettings(xmlstream, "MusicFX")
+                        Case LCase("VoiceFilesList")
+                            wVoiceFileList.LoadFromXML(xmlstream, "VoiceFilesList")
+                        Case LCase("VoiceGain")
+                            wVoiceGainDB = ReadFloat(xmlstream)
+
+                    End Select
+                End If
+            Loop
         Catch ex As Exception
+            ' A malformed file is reported and its reader closed.
+            If xmlstream IsNot Nothing Then xmlstream.Close()
             MsgBox(ex.Message)
             Return False
         End Try
-
-        ' continue to read as long as we haven't gone past the <root> ... </root> element in this XML
-        Do While xmlstream.Read
-
-            ' If this is an element in the XML file, check to see if it is one we can handle
-            If xmlstream.NodeType = System.Xml.XmlNodeType.Element Then
-
-                ' we have an <element> ... </element> section, what element is it?
-                Select Case LCase(xmlstream.Name)
-                    Case LCase("MusicFile")
-                        wMusicFile = xmlstream.ReadString
-
-                    Case LCase("AudioFileCounter")
-                        ' ReadFloat's result is assigned to Integer fields, so it is rounded.
-                        AudioFileCounter = ReadFloat(xmlstream)
-                    Case LCase("MusicLevel")
-                        wMusicLevel = ReadFloat(xmlstream)
-                    Case LCase("VoiceLevel")
-                        wVoiceLevel = ReadFloat(xmlstream)
-                    Case LCase("AudioLibrarySettings.isDefaultProject")
-                        AudioLibrarySettings.IsDefaultProject = ReadBoolean(xmlstream)
-
-                    Case LCase("VoiceFX")
-                        VoiceFX.LoadSettings(xmlstream, "VoiceFX")
-                    Case LCase("MusicFX")
-                        MusicFX.LoadSettings(xmlstream, "MusicFX")
-                    Case LCase("VoiceFilesList")
-                        wVoiceFileList.LoadFromXML(xmlstream, "VoiceFilesList")
-                    Case LCase("VoiceGain")
-                        wVoiceGainDB = ReadFloat(xmlstream)
-
-                End Select
-            End If
-        Loop
         xmlstream.Close()
 
         ' The player is rebuilt after reading so that it uses the loaded music file, voice list
@@ -528,6 +534,7 @@ Public Class ProjectClass
                 If My.Computer.FileSystem.FileExists(vClass.Filename) Then
                     Try
                         My.Computer.FileSystem.DeleteFile(vClass.Filename)
+                    Catch ex As Exception
                     Finally
                     End Try
                 End If
@@ -569,6 +576,7 @@ Public Class ProjectClass
                 If FileFound = False Then
                     Try
                         My.Computer.FileSystem.DeleteFile(fFile)
+                    Catch ex As Exception
                     Finally
                     End Try
                 End If

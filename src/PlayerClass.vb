@@ -87,6 +87,8 @@ Public Class PlayerClass
             Return wMusicFilePlayer
         End Get
         Set(ByVal value As MusicFilePlayerClass)
+            ' The previous player's stream leaves the music submix and is released.
+            If wMusicFilePlayer IsNot Nothing Then BASS_StreamFree(wMusicFilePlayer.BassMixHandle)
             wMusicFilePlayer = value
 
             BASS_Mixer_StreamAddChannel(wMusicHandle, wMusicFilePlayer.BassMixHandle, 0)

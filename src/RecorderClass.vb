@@ -127,8 +127,9 @@ Public Class RecorderClass
                             InitError = "BASS_ERROR_UNKNOWN"
                     End Select
 
-                    ' The recording device is released on failure so InitRecording can be called
-                    ' again.
+                    ' The encoder is closed and the recording device released on failure so
+                    ' InitRecording can be called again.
+                    BASS_WMA_EncodeClose(encHandle)
                     BASS_RecordFree()
 
 
@@ -233,16 +234,16 @@ Public Class RecorderClass
 
     Public Sub [Stop]()
         If initialized Then
-            ' Order: stop the device, abort the thread and give it up to 1 s to flush, then close
-            ' the encoder last so the flush lands before the file is closed.
+            ' Order: stop the device, abort the thread and give it up to 1 s to flush, then free
+            ' the device and close the encoder last so the flush lands before the file is closed.
             BASS_ChannelStop(recHandle)
-            BASS_RecordFree()
         End If
         If isRecording Then
             wThread.Abort()
             wThread.Join(1000)
         End If
         If initialized Then
+            BASS_RecordFree()
             BASS_WMA_EncodeClose(encHandle)
             initialized = False
         End If

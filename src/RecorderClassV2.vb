@@ -86,6 +86,9 @@ Public Class RecorderClassV2
 
         EncBuffersCol.Clear()
         EncBuffer = New RecorderBuffer_Class(EncBufferSize)
+        ' A Thread can be started only once, so each recording gets new ones.
+        wThread = New System.Threading.Thread(AddressOf RecorderThread)
+        encThread = New System.Threading.Thread(AddressOf EncoderThreadPROC)
         encThread.Priority = System.Threading.ThreadPriority.BelowNormal
         EncEndThread = False
 
@@ -102,12 +105,12 @@ Public Class RecorderClassV2
                 Dim bassinfo As BASS_INFO
                 BASS_GetInfo(bassinfo)
                 Dim t As Integer = BASS_GetConfig(0)
-                BytesToDiscard = (bassinfo.latency + t) * 44.1 * Channels * 2
+                BytesToDiscard = (bassinfo.latency + t) * Freq / 1000 * Channels * 2
 
-                ' Latency is in milliseconds, and 44.1 samples per millisecond times 2 bytes per
-                ' 16-bit sample gives bytes. For example, 20 ms stereo is 20 * 44.1 * 2 * 2 = 3528
-                ' bytes.
-                BytesToDiscard = (bassinfo.latency) * 44.1 * Channels * 2
+                ' Latency is in milliseconds, and Freq / 1000 samples per millisecond times 2 bytes
+                ' per 16-bit sample gives bytes. For example, 20 ms stereo at 44100 Hz is
+                ' 20 * 44.1 * 2 * 2 = 3528 bytes.
+                BytesToDiscard = (bassinfo.latency) * Freq / 1000 * Channels * 2
 
                 'start recording
                 recHandle = BASS_RecordStart(Freq, Channels, 0, 0, 0)
@@ -127,10 +130,10 @@ Public Class RecorderClassV2
                         i = BASS_ChannelGetData(recHandle, 0, 0)
                     Loop While i = 0
 
-                    'calculate bytes to discard
-                    Dim TimeDiff As Double = DateAndTime.Timer() - start
+                    'calculate bytes to discard (the wait in milliseconds, at most one second)
+                    Dim TimeDiff As Double = (DateAndTime.Timer() - start) * 1000
                     TimeDiff = UTIL_FixValue(TimeDiff, 0, 1000)
-                    BytesToDiscard = BytesToDiscard + util_FixByteNumber(TimeDiff * 44.1)
+                    BytesToDiscard = BytesToDiscard + util_FixByteNumber(TimeDiff * Freq / 1000 * Channels * 2)
 
                     initialized = True
 
@@ -152,8 +155,9 @@ Public Class RecorderClassV2
                     ElseIf errCode = BASS_ERROR_UNKNOWN Then
                         InitError = "BASS_ERROR_UNKNOWN"
                     End If
-                    ' Frees the recording device on failure so that InitRecording can be called
-                    ' again.
+                    ' Closes the encoder and frees the recording device on failure so that
+                    ' InitRecording can be called again.
+                    BASS_WMA_EncodeClose(encHandle)
                     BASS_RecordFree()
                 End If
             Else
@@ -300,6 +304,7 @@ Public Class RecorderClassV2
 
             If Buf Is Nothing = False Then
                 BASS_WMA_EncodeWrite(encHandle, Buf.ReadAddress, Buf.BytesWritten)
+                Marshal.FreeHGlobal(Buf.ReadAddress)
             End If
             ' The loop ends only when Stop has set EncEndThread and no buffers remain queued. This
             ' drains the queue before exit.
@@ -324,9 +329,9 @@ Public Class RecorderClassV2
     Public Sub [Stop]()
 
         If initialized = True Then
-            ' The channel is stopped and recording freed before the threads are stopped.
+            ' The channel is stopped before the threads are stopped; the device is freed after
+            ' them, once the abort handler has read the pending data.
             BASS_ChannelStop(recHandle)
-            BASS_RecordFree()
         End If
 
         If isRecording Then
@@ -341,9 +346,11 @@ Public Class RecorderClassV2
             ' The encoder is joined before BASS_WMA_EncodeClose, so no write can reach a closed
             ' encoder.
             encThread.Join()
+            isRecording = False
         End If
 
         If initialized = True Then
+            BASS_RecordFree()
             'save any data in encode buffer
             BASS_WMA_EncodeClose(encHandle)
             initialized = False

@@ -33,8 +33,8 @@ Public Class StartUpForm
     End Sub
 
     Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        ' vpObj is set only by Button2.
-        vpObj.Stop()
+        ' vpObj is set only by Button2; before that there is nothing to stop.
+        If vpObj IsNot Nothing Then vpObj.Stop()
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
@@ -103,8 +103,8 @@ Public Class StartUpForm
     End Sub
 
     Private Sub Button6_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
-        ' Requires Button4 to have created the recorder.
-        Me.recorder.Stop()
+        ' Button4 creates the recorder; before that there is nothing to stop.
+        If Me.recorder IsNot Nothing Then Me.recorder.Stop()
     End Sub
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
@@ -123,9 +123,9 @@ Public Class StartUpForm
 
         cb = sender
 
-        ' Requires Button1 to have run first, because mPlayer stays Nothing until then. The same
-        ' holds for the other effect check boxes and for Button8.
-        If Me.mPlayer.BassMixHandle <> 0 Then
+        ' mPlayer stays Nothing until Button1 runs; until then the effect check boxes and Button8
+        ' do nothing.
+        If Me.mPlayer IsNot Nothing AndAlso Me.mPlayer.BassMixHandle <> 0 Then
             If cb.Checked Then
                 Me.FX.Reverb.Enabled = True
                 Me.FX.StreamRestartFX()
@@ -137,7 +137,7 @@ Public Class StartUpForm
     End Sub
 
     Private Sub Button8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button8.Click
-        mPlayer.Stop()
+        If mPlayer IsNot Nothing Then mPlayer.Stop()
     End Sub
 
     Private Sub CheckBox2_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles CheckBox2.CheckedChanged
@@ -145,7 +145,7 @@ Public Class StartUpForm
 
         cb = sender
 
-        If Me.mPlayer.BassMixHandle <> 0 Then
+        If Me.mPlayer IsNot Nothing AndAlso Me.mPlayer.BassMixHandle <> 0 Then
             If cb.Checked Then
                 Me.FX.Delay.Enabled = True
                 Me.FX.StreamRestartFX()
@@ -161,7 +161,7 @@ Public Class StartUpForm
 
         cb = sender
 
-        If Me.mPlayer.BassMixHandle <> 0 Then
+        If Me.mPlayer IsNot Nothing AndAlso Me.mPlayer.BassMixHandle <> 0 Then
             If cb.Checked Then
                 Me.FX.BassReduction.Enabled = True
                 Me.FX.StreamRestartFX()
@@ -177,7 +177,7 @@ Public Class StartUpForm
 
         cb = sender
 
-        If Me.mPlayer.BassMixHandle <> 0 Then
+        If Me.mPlayer IsNot Nothing AndAlso Me.mPlayer.BassMixHandle <> 0 Then
             If cb.Checked Then
                 Me.FX.VoiceReduction.Enabled = True
                 Me.FX.StreamRestartFX()
@@ -193,7 +193,7 @@ Public Class StartUpForm
 
         cb = sender
 
-        If Me.mPlayer.BassMixHandle <> 0 Then
+        If Me.mPlayer IsNot Nothing AndAlso Me.mPlayer.BassMixHandle <> 0 Then
             If cb.Checked Then
                 Me.FX.EQ.Enabled = True
                 ' Only the EQ box assigns a preset name, and it does so before the restart.
@@ -238,7 +238,7 @@ Public Class StartUpForm
         Dim tCol As New Collection
 
         tCol.Add("1", "asd")
-        tCol.Add("2", "asd")
+        tCol.Add("2", "asd2")
 
     End Sub
 

@@ -370,8 +370,16 @@ Public Class VoiceFilePUSHPlayer
 
 
     Public Sub Init(ByVal VoiceFileListObj As VoiceFilesListClass, Optional ByVal wBufferSize As Integer = 100000)
+        ' A larger buffer gets blocks of its size; the silence block is cleared again.
+        If wBufferSize > Me.BufferSize Then
+            Me.EmptyDataBlock = Marshal.ReAllocHGlobal(Me.EmptyDataBlock, New IntPtr(wBufferSize + 12))
+            Me.BufferDataBlock = Marshal.ReAllocHGlobal(Me.BufferDataBlock, New IntPtr(wBufferSize + 12))
+            Marshal.Copy(New Byte(wBufferSize - 1) {}, 0, Me.EmptyDataBlock, wBufferSize)
+        End If
         Me.BufferSize = wBufferSize
         Dim wFilesToPlay As Collection = VoiceFileListObj.GetFileCollection
+        ' Streams of an earlier Init are freed before the list is refilled.
+        Me.Stop()
         Me.FileList.Clear()
         For Each vf As VoiceFileClass In wFilesToPlay
             Dim wFileStream As New VoiceFileStream_Class

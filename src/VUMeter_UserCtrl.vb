@@ -113,6 +113,8 @@ Friend Class VUMeter_UserCtrl
 		Set(ByVal Value As Integer)
 			m_BarWidth = Value
 			RaiseEvent BarWidthChange()
+			' The block count and gradient steps follow the bar width, so Resize runs again.
+			VUMeter_UserCtrl_Resize(Me, New System.EventArgs())
 			UpdatevDC()
 		End Set
 	End Property
@@ -147,8 +149,9 @@ Friend Class VUMeter_UserCtrl
 			m_Color1 = Value
 			RaiseEvent Color1Change()
 			' The gradient steps are computed only in the Resize handler, so changing a colour
-			' must rerun it.
+			' must rerun it, then repaint.
 			VUMeter_UserCtrl_Resize(Me, New System.EventArgs())
+			UpdatevDC()
 		End Set
 	End Property
 	
@@ -161,7 +164,7 @@ Friend Class VUMeter_UserCtrl
 			RaiseEvent Color2Change()
 			' Same as Color1: the gradient factors are recomputed from the new end colour.
 			VUMeter_UserCtrl_Resize(Me, New System.EventArgs())
-			
+			UpdatevDC()
 		End Set
 	End Property
 	
@@ -338,6 +341,7 @@ Friend Class VUMeter_UserCtrl
             ' Bars start 2 pixels down and end at bottomY, leaving a 2 pixel margin top and
             ' bottom.
             e.FillRectangle(cBrush, x1, 2, x2 - x1, bottomY - 2)
+            cBrush.Dispose()
 
         Next blockI
 
@@ -354,11 +358,14 @@ Friend Class VUMeter_UserCtrl
                 e.FillRectangle(cBrush, x1, 2, x2 - x1, bottomY - 2)
 
             Next blockI
+            cBrush.Dispose()
         End If
 
         If m_BorderVisible Then
             ' Width - 1 and Height - 1 keep the 1 pixel outline inside the client area.
-            e.DrawRectangle(New System.Drawing.Pen(m_BorderColor), 0, 0, Me.Width - 1, Me.Height - 1)
+            Using BorderPen As New System.Drawing.Pen(m_BorderColor)
+                e.DrawRectangle(BorderPen, 0, 0, Me.Width - 1, Me.Height - 1)
+            End Using
         End If
 
     End Sub

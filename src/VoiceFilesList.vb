@@ -435,6 +435,8 @@ Public Class VoiceFilesPlayerClass
     End If
 
     NextVoiceFileI = -1
+    ' A seek replaces what an earlier seek put on the stack.
+    Stack.Clear()
 
     '1. If there are files
     If VoiceFilesCOUNT > 0 Then
@@ -481,8 +483,16 @@ Public Class VoiceFilesPlayerClass
         Stack.Remove(Str(i.StreamHandle))
       Next
       Stack.Clear()
+      ' Takes still waiting or skipped by a seek are not on the stack; they are freed too.
+      If SortedVFList IsNot Nothing Then
+        For Each vf As VoiceFileHolderStruct In SortedVFList
+          BassMain.BASS_StreamFree(vf.StreamHandle)
+        Next
+      End If
     End SyncLock
 
+    ' The player thread sees the empty stack and ends; Seek waits for that.
+    If PlayerThread IsNot Nothing AndAlso PlayerThread.IsAlive Then PlayerThread.Join()
     IsPlaying = False
 
   End Sub

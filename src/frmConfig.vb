@@ -95,10 +95,10 @@ Public Class frmConfig
         If FolderBrowserDialog1.SelectedPath = "" Then Exit Sub
         Dim s As String
         For Each s In ListBox1.Items
-            ' Case-insensitive prefix test: a folder equal to or inside a listed one is refused,
-            ' e.g. with "C:\Music" listed, "c:\music\Rock" is rejected. A parent of a listed
-            ' folder is still accepted.
-            If Len(FolderBrowserDialog1.SelectedPath) >= Len(s) And Strings.Left(LCase(s), Len(s)) = Strings.Left(LCase(FolderBrowserDialog1.SelectedPath), Len(s)) Then
+            ' Case-insensitive prefix test on whole folder names: a folder equal to or inside a
+            ' listed one is refused, e.g. with "C:\Music" listed, "c:\music\Rock" is rejected and
+            ' "C:\Music2" is not. A parent of a listed folder is still accepted.
+            If (LCase(FolderBrowserDialog1.SelectedPath).Replace("\", "/").TrimEnd("/"c) & "/").StartsWith(LCase(s).Replace("\", "/").TrimEnd("/"c) & "/") Then
                 MsgBox("Folder already in list:" & vbNewLine & s)
                 Exit Sub
             End If

@@ -556,8 +556,8 @@ Partial Public Class frmPlayer
     End Sub
 
     ''' <summary>
-    ''' Returns False only when the user picks Cancel, which aborts the close, new or open in
-    ''' progress. A Yes whose save dialog is cancelled or whose save fails still returns True.
+    ''' Returns False when the user picks Cancel, or picks Yes and the project is not saved (the
+    ''' save dialog cancelled or the save failed), which aborts the close, new or open in progress.
     ''' </summary>
     Private Function SaveProject_Continue() As Boolean
         ' A default project with no file of its own and a music file loaded is saved automatically
@@ -594,8 +594,8 @@ Partial Public Class frmPlayer
 
             Return True
         ElseIf Project.AudioLibrarySettings.IsDefaultProject And Project.ProjectFilename <> "" Then
-            'No need to ask user to do anything
-            If Project.FileChanged Then SaveProject(Project.ProjectFilename)
+            'No need to ask user to do anything, unless the save fails: then the prompt below asks
+            If Project.FileChanged AndAlso Not SaveProject(Project.ProjectFilename) Then GoTo nerror
             Return True
         End If
 
@@ -612,7 +612,7 @@ nerror:
         Select Case MsgBox("The project has changed, save changes ?", MsgBoxStyle.Question Or MsgBoxStyle.YesNoCancel, Nothing)
             Case MsgBoxResult.Yes
                 Button_Save(Nothing, Nothing)
-                Return True
+                Return Not Project.FileChanged
             Case MsgBoxResult.No
                 'do nothing
                 Return True

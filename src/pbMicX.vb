@@ -669,6 +669,9 @@ Imports System.Runtime.InteropServices
                     'timer.
                     Timer1.Enabled = True
 
+                Else
+                    ' No microphone line: the timer must not poll this mixer with an old line.
+                    Timer1.Enabled = False
                 End If
 
             Else
@@ -711,6 +714,8 @@ Imports System.Runtime.InteropServices
         ML.dwComponentType = MIXERLINE_COMPONENTTYPE_DST_SPEAKERS
         mmResult = mixerGetLineInfo(m_hMixer, ML, MIXER_GETLINEINFOF_COMPONENTTYPE)
         If mmResult = rec_MIXER_RETURN_STATE.Ready Then
+            ' Stays so when no source line is a microphone.
+            GetMicLine = pb_MIXER_RETURN_STATE.InvalidLine
             ' Walks the sources of the speakers destination and stops at the first whose component
             ' type is microphone. dstMxl then describes that line, and its dwLineID is what the
             ' control lookups use.
@@ -749,6 +754,8 @@ Imports System.Runtime.InteropServices
         mxlc.cbStruct = Marshal.SizeOf(mxlc)
         mxlc.dwLineID = lLineID
         mxlc.dwControl = ctlType
+        ' A ONEBYTYPE request asks for exactly one control.
+        mxlc.cControls = 1
 
 
         mxlc.cbmxctrl = Marshal.SizeOf(mxc)
@@ -1028,11 +1035,10 @@ Imports System.Runtime.InteropServices
     End Sub
 #Region "Constructor / Destructor"
     ''' <summary>
-    ''' Runs from New and again on every ControlAdded, so adding a child control reopens mixer 0 and
-    ''' rereads the card. Initialize sizes each reserved array to the ten elements its SizeConst
-    ''' expects.
+    ''' Runs from New: it opens mixer 0 and reads the card. Initialize sizes each reserved array to
+    ''' the ten elements its SizeConst expects.
     ''' </summary>
-    Private Sub UserControl_Initialize() Handles Me.ControlAdded
+    Private Sub UserControl_Initialize()
         m_mxc_gain.Initialize()
         m_mxc_mute.Initialize()
         m_mxc_volume.Initialize()
@@ -1044,14 +1050,14 @@ Imports System.Runtime.InteropServices
 
     End Sub
     ''' <summary>
-    ''' Called from Dispose as well as on ControlRemoved. The mixer is closed before the timer is
-    ''' stopped.
+    ''' Called from Dispose. The mixer is closed before the timer is stopped.
     ''' </summary>
-    Private Sub UserControl_Terminate() Handles Me.ControlRemoved
+    Private Sub UserControl_Terminate()
 
 
         If Not (m_hMixer = 0) Then
             mixerClose(m_hMixer)
+            m_hMixer = 0
         End If
 
         Timer1.Enabled = False

@@ -55,10 +55,41 @@ Public Class AudioTests
         Assert.True(L > 1000 And R > 1000, L & " " & R)
         Assert.InRange(UTIL_GetAudioFileLength(Target), 1.8, 2.4)
         Assert.InRange(TestProgram.RMS(TestProgram.ReadSamples(Target), 0.2, 1.8), 1000, 30000)
+        ' The same recorder records again.
+        Assert.True(Recorder.InitRecording())
+        Recorder.Start()
+        Threading.Thread.Sleep(600)
+        Recorder.Stop()
+        Assert.InRange(UTIL_GetAudioFileLength(Target), 0.4, 1.0)
 
         Dim Failing As New RecorderClassV2(TestProgram.Media & "/missing/take.wma", 44100, 2, -1)
         Assert.False(Failing.InitRecording())
         Assert.Equal("Error initializing encoder", Failing.GetInitError)
+    End Sub
+
+    <Fact>
+    Public Sub TestFormPlayers_SeekTwiceWhileStopped_AndANewMusicPlayerReplacesTheOld()
+        TestProgram.Start()
+        Dim List As New VoiceFilesListClass
+        List.AddRecording(TestProgram.MakeSong("long.wav", 4), 0)
+        Dim Voices As New VoiceFilesPlayerClass(List)
+        Voices.InitPlayback()
+        Voices.Seek(1)
+        Voices.Seek(2)
+        Voices.Stop()
+
+        Dim Player As New PlayerClass(TestProgram.MakeSong("old.wav", 3), New VoiceFilesListClass)
+        Player.MusicFilePlayer = New MusicFilePlayerClass(TestProgram.MakeSong("new.wav", 3))
+        Player.PlayVoiceFiles = False
+        Player.MusicFX = New FXCollectionClass
+        Player.InitPlayback()
+        Player.Seek(0)
+        Player.Play()
+        TestProgram.Pump(0.5)
+        Dim Level As Integer = Player.GetMusicRMS()
+        BASS_StreamFree(Player.BassMixHandle)
+        ' One sine at an eighth of full scale; both together would be twice as loud.
+        Assert.InRange(Level, 2000, 4000)
     End Sub
 
     <Fact>

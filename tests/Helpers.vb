@@ -79,13 +79,14 @@ Public Class TestProgram
     End Function
 End Class
 
-''' <summary>Answers the next file dialog with a file name, as a user typing it and pressing Save.</summary>
+''' <summary>Answers the next file dialog with a file name, as a user typing it and pressing Save (or the button named).</summary>
 Public Class FileDialogAnswer
     Private WithEvents Clock As New Timer With {.Interval = 200}
-    Private ReadOnly FileName As String
+    Private ReadOnly FileName, Press As String
 
-    Public Sub New(ByVal wFileName As String)
+    Public Sub New(ByVal wFileName As String, Optional ByVal wPress As String = "")
         FileName = wFileName
+        Press = wPress
         Clock.Start()
     End Sub
 
@@ -93,7 +94,7 @@ Public Class FileDialogAnswer
         For Each f As Form In Application.OpenForms
             Dim Controls As List(Of Control) = AllControls(f)
             Dim Name As ComboBox = Controls.OfType(Of ComboBox).FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)
-            Dim Save As Button = Controls.OfType(Of Button).FirstOrDefault(Function(b) b.Text.Replace("&", "") = "Save" Or b.Text.Replace("&", "") = "Open")
+            Dim Save As Button = Controls.OfType(Of Button).FirstOrDefault(Function(b) If(Press = "", b.Text.Replace("&", "") = "Save" Or b.Text.Replace("&", "") = "Open", b.Text.Replace("&", "") = Press))
             If Name IsNot Nothing And Save IsNot Nothing Then
                 Clock.Stop()
                 Name.Text = FileName
@@ -103,7 +104,7 @@ Public Class FileDialogAnswer
         Next
     End Sub
 
-    Private Shared Function AllControls(ByVal Parent As Control) As List(Of Control)
+    Friend Shared Function AllControls(ByVal Parent As Control) As List(Of Control)
         Dim List As New List(Of Control)
         For Each c As Control In Parent.Controls
             List.Add(c)
@@ -113,11 +114,14 @@ Public Class FileDialogAnswer
     End Function
 End Class
 
-''' <summary>Presses Enter on the next message box.</summary>
+''' <summary>Presses Enter (or the button named) on the next message box.</summary>
 Public Class MessageAnswer
     Private WithEvents Clock As New Timer With {.Interval = 300}
+    Private ReadOnly Press As String
+    Public Answered As Boolean
 
-    Public Sub New()
+    Public Sub New(Optional ByVal wPress As String = "")
+        Press = wPress
         Clock.Start()
     End Sub
 
@@ -125,7 +129,32 @@ Public Class MessageAnswer
         For Each f As Form In Application.OpenForms
             If f.GetType().Name = "MessageBoxForm" Then
                 Clock.Stop()
-                f.AcceptButton.PerformClick()
+                Answered = True
+                If Press = "" Then f.AcceptButton.PerformClick() Else f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = Press).PerformClick()
+                Exit Sub
+            End If
+        Next
+    End Sub
+End Class
+
+''' <summary>Answers the next folder dialog with a folder, as a user picking it and pressing OK.</summary>
+Public Class FolderDialogAnswer
+    Private WithEvents Clock As New Timer With {.Interval = 200}
+    Private ReadOnly Dialog As FolderBrowserDialog
+    Private ReadOnly Folder As String
+
+    Public Sub New(ByVal wDialog As FolderBrowserDialog, ByVal wFolder As String)
+        Dialog = wDialog
+        Folder = wFolder
+        Clock.Start()
+    End Sub
+
+    Private Sub Clock_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Clock.Tick
+        For Each f As Form In Application.OpenForms
+            If f.Modal AndAlso FileDialogAnswer.AllControls(f).OfType(Of TreeView).Any() Then
+                Clock.Stop()
+                Dialog.SelectedPath = Folder
+                f.DialogResult = DialogResult.OK
                 Exit Sub
             End If
         Next

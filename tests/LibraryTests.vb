@@ -32,6 +32,14 @@ Public Class LibraryTests
         IO.File.Delete(Second)
         ScanAndWait(1)
         Assert.Equal({"First Song"}, ListedTitles())
+
+        ' A song in a folder that is listed and also inside another listed folder is added once.
+        IO.Directory.CreateDirectory(Folder & "/inner")
+        TestProgram.MakeSong("scan/inner/three.mp3", 1)
+        Dim Nested As New AudioLibraryClass
+        Nested.SetScanDirs("|" & Folder & "|" & Folder & "/inner")
+        Nested.ScanNewFiles()
+        Assert.Equal(2, Nested.AudioFilesList.Count)
     End Sub
 
     <Fact>

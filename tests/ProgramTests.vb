@@ -52,6 +52,15 @@ Public Class PlayerFormTests
         frmPlayerOBJ.BtnStop.PerformClick()
         Assert.True(frmPlayerOBJ.BtnPlay.Enabled And Not frmPlayerOBJ.TimerPlayback.Enabled)
 
+        ' A full meter is lit across its width after its bars are made narrower.
+        Dim Meter As Object = frmPlayerOBJ.VuMeterMusic
+        Meter.Value = Meter.MaxValue
+        Meter.BarWidth = 1
+        Dim Size As Drawing.Size = Meter.Size
+        Dim Drawn As New Drawing.Bitmap(Size.Width, Size.Height)
+        Meter.DrawToBitmap(Drawn, New Drawing.Rectangle(Drawing.Point.Empty, Size))
+        Assert.NotEqual(Meter.BackColor.ToArgb(), Drawn.GetPixel(Size.Width * 3 \ 4, Size.Height \ 2).ToArgb())
+
         ' A second Stop changes nothing; Forward while stopped, then Play, plays from the new place.
         frmPlayerOBJ.BtnStop.PerformClick()
         frmPlayerOBJ.BtnForward.PerformClick()
@@ -95,13 +104,59 @@ Public Class PlayerFormTests
         Environment.SetEnvironmentVariable("BASS_STUB_INPUT", Nothing)
 
         Setup.TabControl1.SelectedTab = Setup.TabPage2
+        ' A folder inside a listed one is refused; one whose name only begins like it is added.
+        Dim Pick As New FolderDialogAnswer(Setup.FolderBrowserDialog1, TestProgram.Media & "/a/inner")
+        Dim Refused As New MessageAnswer()
+        Setup.btn_Add.PerformClick()
+        Assert.True(Refused.Answered)
+        Pick = New FolderDialogAnswer(Setup.FolderBrowserDialog1, TestProgram.Media & "/bb")
+        Dim Answer As New MessageAnswer()
+        Setup.btn_Add.PerformClick()
+        Assert.Equal(3, Setup.ListBox1.Items.Count)
+        Setup.ListBox1.SelectedIndex = 2
+        Setup.btn_Delete.PerformClick()
         Setup.ListBox1.SelectedIndex = 0
         Setup.btn_Delete.PerformClick()
-        Dim Answer As New MessageAnswer()
         Setup.btn_OK.PerformClick()
         Assert.Equal("|" & TestProgram.Media & "/b", AudioLibrary.GetScanDirsString())
         Assert.Equal(Setup.ListBox3.Items(0), App.AudioSettings.DeviceName)
         Assert.True(Setup.IsDisposed)
+    End Sub
+
+    <Fact>
+    Public Sub Rec_ThatCannotWriteItsTake_SaysSo_AndTheTakesStillPlay()
+        TestProgram.Start()
+        Project.Test_AddVoiceFile(TestProgram.MakeSong("heard.wav", 3), 0)
+        Project.WorkPath = TestProgram.Media & "/missing"
+        Dim Answer As New MessageAnswer()
+        frmPlayerOBJ.BtnRec.PerformClick()
+        Assert.True(Answer.Answered And frmPlayerOBJ.BtnRec.Enabled)
+        frmPlayerOBJ.BtnPlay.PerformClick()
+        TestProgram.Pump(0.5)
+        Assert.InRange(Project.GetVoiceRMS(), 1000, 30000)
+        frmPlayerOBJ.BtnStop.PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub SavePrompt_KeepsTheProjectUntilItIsSaved_AndAsksWhenTheAutomaticSaveFails()
+        TestProgram.Start()
+        Project.Test_AddVoiceFile(TestProgram.MakeSong("unsaved.wav", 1), 0)
+        Project.NewRecordingAdded = True
+        Project.FileChanged = True
+        Dim Kept As ProjectClass = Project
+        ' Yes, then Cancel in the Save As dialog: New does not replace the project.
+        Dim Yes As New MessageAnswer()
+        Dim Cancel As New FileDialogAnswer("", "Cancel")
+        frmPlayerOBJ.ToolStripButton1.PerformClick()
+        Assert.Same(Kept, Project)
+
+        ' A library song's project that cannot be saved where it was asks, and No drops it.
+        Project.AudioLibrarySettings.IsDefaultProject = True
+        Project.ProjectFilename = TestProgram.Media & "/missing/song.jsing project"
+        Dim No As New MessageAnswer("No")
+        frmPlayerOBJ.ToolStripButton1.PerformClick()
+        Assert.True(No.Answered)
+        Assert.NotSame(Kept, Project)
     End Sub
 
     <Fact>
