@@ -28,8 +28,8 @@ Public Class RecorderClassV2
     Dim encHandle As Int32
 
     'thread
-    Dim wThread As New System.Threading.Thread(AddressOf RecorderThread)
-    Dim encThread As New System.Threading.Thread(AddressOf EncoderThreadPROC)
+    Dim wThread As System.Threading.Thread
+    Dim encThread As System.Threading.Thread
     Dim threadLock As New Object
     Dim EncBuffer As RecorderBuffer_Class
     Dim EncBuffersCol As New Microsoft.VisualBasic.Collection

@@ -475,15 +475,10 @@ Public Class VoiceFilesPlayerClass
   End Sub
   Public Sub [Stop]()
     SyncLock (Me.ThreadLock)
-      Dim i As VFStackClass
-
       NextVoiceFileI = -1
-      For Each i In Stack
-        BassMain.BASS_StreamFree(i.StreamHandle)
-        Stack.Remove(Str(i.StreamHandle))
-      Next
       Stack.Clear()
-      ' Takes still waiting or skipped by a seek are not on the stack; they are freed too.
+      ' Every take's stream is freed once: those on the stack, those still waiting and those a
+      ' seek skipped.
       If SortedVFList IsNot Nothing Then
         For Each vf As VoiceFileHolderStruct In SortedVFList
           BassMain.BASS_StreamFree(vf.StreamHandle)
