@@ -70,6 +70,8 @@ Module Util
         Dim ss As Integer
 
         ' 125.4 s gives "02:05". Minutes do not wrap at 60, so 3725 s gives "62:05".
+        ' Rounded to whole seconds first, so 119.7 s gives "02:00", not "01:60".
+        Secs = CInt(Secs)
         mm = CInt(Int(Secs / 60))
         ss = CInt(Secs - mm * 60)
 
