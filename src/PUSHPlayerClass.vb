@@ -73,7 +73,7 @@ Public Class PUSHPlayerClass
             If musicHandle <> 0 Then
                 BASS_StreamFree(musicHandle)
             End If
-            musicHandle = BASS_StreamCreateFileEX(0, value, 0, 0, 2228224)
+            musicHandle = BASS_StreamCreateFileEX(0, value, 0, 0, BASS_MP3_SETPOS Or BASS_STREAM_DECODE)
             BASS_Mixer_StreamAddChannel(BassMixMusic, musicHandle, 0)
             ' The level DSP of the previous file is removed, so only one stays attached.
             BASS_ChannelRemoveDSP(BassMixMusic, MusicLevelDSPHandle)

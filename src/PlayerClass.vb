@@ -166,10 +166,9 @@ Public Class PlayerClass
         LastSeekTime = 0
         BassMixHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, 0)
 
-        ' &H200000 is BASS_STREAM_DECODE. These submixes are never played directly; the master
-        ' mixer pulls their data.
-        wMusicHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, &H200000)
-        wVoiceHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, &H200000)
+        ' These submixes are never played directly; the master mixer pulls their data.
+        wMusicHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, BASS_STREAM_DECODE)
+        wVoiceHandle = BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, BASS_STREAM_DECODE)
 
         wMusicFilePlayer = New MusicFilePlayerClass(MusicFilePath)
         VoiceFilesPlayer = New VoiceFilesPlayerClass(VoiceFilesList)

@@ -64,7 +64,7 @@ Public Class ProjectClass
         Set(ByVal Value As Integer)
             wMainLevel = Value
             ' Levels are stored as 0 to 100 and scaled to 0 to 1 for the mixer, so 80 becomes 0.8.
-            BASSMain.BASS_ChannelSetAttribute(Player.BassMixHandle, 2, (wMainLevel / 100))
+            BASSMain.BASS_ChannelSetAttribute(Player.BassMixHandle, BASS_ATTRIB_VOL, (wMainLevel / 100))
         End Set
         Get
             Return wMainLevel
@@ -302,7 +302,7 @@ Public Class ProjectClass
 
         ' begin - Music channel
         If wMusicFile <> "" Then
-            MusicHandle = BASSMain.BASS_StreamCreateFileEX(0, wMusicFile, 0, 0, 2228224)
+            MusicHandle = BASSMain.BASS_StreamCreateFileEX(0, wMusicFile, 0, 0, BASS_MP3_SETPOS Or BASS_STREAM_DECODE)
             If MusicHandle <> 0 Then
                 MusicMixHandle = BASSmix.BASS_Mixer_StreamCreate(44100, 2, 2228224)
                 BASSmix.BASS_Mixer_StreamAddChannel(MusicMixHandle, MusicHandle, 0)
@@ -324,8 +324,8 @@ Public Class ProjectClass
         ' end - Voice channel
 
         ' begin - master (top level mixer)
-        BASSMain.BASS_ChannelSetAttribute(MusicMixHandle, 2, wMusicLevel / 100)
-        BASSMain.BASS_ChannelSetAttribute(VoiceMixHandle, 2, wVoiceLevel / 100)
+        BASSMain.BASS_ChannelSetAttribute(MusicMixHandle, BASS_ATTRIB_VOL, wMusicLevel / 100)
+        BASSMain.BASS_ChannelSetAttribute(VoiceMixHandle, BASS_ATTRIB_VOL, wVoiceLevel / 100)
         MasterMixHandle = BASSmix.BASS_Mixer_StreamCreate(44100, 2, 2228224)
         BASSmix.BASS_Mixer_StreamAddChannel(MasterMixHandle, MusicMixHandle, 0)
         BASSmix.BASS_Mixer_StreamAddChannel(MasterMixHandle, VoiceMixHandle, 0)

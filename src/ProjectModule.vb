@@ -162,7 +162,7 @@ Module ProjectModule
         If Dir(mFilename, FileAttribute.Normal) <> "" Then
             'dir already exist
             For i As Integer = 1 To 1000
-                mFilename = Util.UTIL_GetAbsolutePath(My.Settings.DefaultProjectPath) & "\" & MFN & "(" & i & ").jsing project"
+                mFilename = Util.UTIL_GetAbsolutePath(My.Settings.DefaultProjectPath) & "\" & MFN & "(" & i & ")" & ProjectsExtension
                 If Dir(mFilename, FileAttribute.Normal) = "" Then Exit For
                 mFilename = ""
             Next

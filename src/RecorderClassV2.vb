@@ -104,7 +104,7 @@ Public Class RecorderClassV2
             If encHandle <> 0 Then
                 Dim bassinfo As BASS_INFO
                 BASS_GetInfo(bassinfo)
-                Dim t As Integer = BASS_GetConfig(0)
+                Dim t As Integer = BASS_GetConfig(BASS_CONFIG_BUFFER)
                 BytesToDiscard = (bassinfo.latency + t) * Freq / 1000 * Channels * 2
 
                 ' Latency is in milliseconds, and Freq / 1000 samples per millisecond times 2 bytes

@@ -38,8 +38,7 @@ Public Class VoiceFileClass
     '' Mono data to both left and right channels because Bass seems to store mono 
     '' audio in just the right channel
 
-    'Flags: BASS_STREAM_PRESCAN Or BASS_STREAM_DECODE
-    Dim streamhandle As Integer = BassMain.BASS_StreamCreateFileEX(0, wFilename, 0, 0, &H20000 Or &H200000)
+    Dim streamhandle As Integer = BassMain.BASS_StreamCreateFileEX(0, wFilename, 0, 0, BASS_MP3_SETPOS Or BASS_STREAM_DECODE)
 
     'If stream not loaded then exit
     If streamhandle = 0 Then Exit Sub
@@ -413,13 +412,12 @@ Public Class VoiceFilesPlayerClass
   Public Property Level() As Integer
     Get
       Dim Volume As Single
-      'Attribute 2: BASS_ATTRIB_VOL
-      BassMain.BASS_ChannelGetAttribute(BassMixHandle, 2, Volume)
+      BassMain.BASS_ChannelGetAttribute(BassMixHandle, BASS_ATTRIB_VOL, Volume)
       ' Volume 0..1 is shown as 0..100; for example, setting 75 stores 0.75.
       Return CInt(Volume * 100)
     End Get
     Set(ByVal value As Integer)
-      BassMain.BASS_ChannelSetAttribute(BassMixHandle, 2, CSng(value / 100))
+      BassMain.BASS_ChannelSetAttribute(BassMixHandle, BASS_ATTRIB_VOL, CSng(value / 100))
     End Set
   End Property
 #End Region
@@ -519,8 +517,7 @@ Public Class VoiceFilesPlayerClass
       For Each tempVFOBJ In vfList
         SortedVFList(vfIndex).VoiceFileOBJ = tempVFOBJ
 
-        'Flags: BASS_STREAM_PRESCAN Or BASS_STREAM_DECODE
-        SortedVFList(vfIndex).StreamHandle = BassMain.BASS_StreamCreateFileEX(0, tempVFOBJ.Filename, 0, 0, &H20000 Or &H200000)
+        SortedVFList(vfIndex).StreamHandle = BassMain.BASS_StreamCreateFileEX(0, tempVFOBJ.Filename, 0, 0, BASS_MP3_SETPOS Or BASS_STREAM_DECODE)
 
         If tempVFOBJ.TreatAsMono Then
           ' MonoChannel is passed to the DSP as its user value.
@@ -680,8 +677,7 @@ SkipPlay:
   End Sub
 
   Public Sub New(ByVal wVoiceFilesList As VoiceFilesListClass)
-    'Flags: BASS_STREAM_DECODE
-    BassMixHandle = BASSmix.BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, &H200000)
+    BassMixHandle = BASSmix.BASS_Mixer_StreamCreate(App.AudioSettings.DeviceFreq, 2, BASS_STREAM_DECODE)
     Me.VoiceFilesList = wVoiceFilesList
   End Sub
 End Class

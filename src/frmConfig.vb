@@ -140,7 +140,7 @@ Public Class frmConfig
             If BASS_GetDeviceInfo(MyDev, wDevInfo) Then
 
                 'INIT AUDIO PLAYER?
-                If (wDevInfo.flags And 4) = 0 Then
+                If (wDevInfo.flags And BASS_DEVICE_INIT) = 0 Then
                     BASS_Init(MyDev, App.AudioSettings.DeviceFreq, BASS_DEVICE_LATENCY, 0, 0)
                 End If
             End If
@@ -182,9 +182,9 @@ Public Class frmConfig
             End If
 
             If BASS_GetDeviceInfo(MyDev, wDevInfo) Then
-                If (wDevInfo.flags And 4) = 0 Then
+                If (wDevInfo.flags And BASS_DEVICE_INIT) = 0 Then
                     'INIT AUDIO PLAYER?
-                    If BASS_Init(MyDev, App.AudioSettings.DeviceFreq, 256, 0, 0) = 0 Then
+                    If BASS_Init(MyDev, App.AudioSettings.DeviceFreq, BASS_DEVICE_LATENCY, 0, 0) = 0 Then
                         MsgBox("Error initializing device", MsgBoxStyle.Critical)
                         Exit Sub
                     End If

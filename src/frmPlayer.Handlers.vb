@@ -510,8 +510,8 @@ Partial Public Class frmPlayer
         SaveFileDialog1.Title = "Save As..."
         SaveFileDialog1.AddExtension = True
         ' Gives the extension "jsing project" without the leading dot.
-        SaveFileDialog1.DefaultExt = Replace(".jsing project", ".", "")
-        SaveFileDialog1.Filter = "Just sing project" & "|*.jsing project"
+        SaveFileDialog1.DefaultExt = Replace(ProjectsExtension, ".", "")
+        SaveFileDialog1.Filter = "Just sing project" & "|*" & ProjectsExtension
         SaveFileDialog1_OkPressed = False
         SaveFileDialog1.RestoreDirectory = True
         SaveFileDialog1.ShowDialog()
@@ -533,8 +533,8 @@ Partial Public Class frmPlayer
         If SaveProject_Continue() = True Then
 
             OpenFileDialog1.AddExtension = True
-            OpenFileDialog1.DefaultExt = Replace(".jsing project", ".", "")
-            OpenFileDialog1.Filter = "Just sing project" & "|*.jsing*"
+            OpenFileDialog1.DefaultExt = Replace(ProjectsExtension, ".", "")
+            OpenFileDialog1.Filter = "Just sing project" & "|*" & ProjectsExtensionOPEN
             OpenFileDialog1_OkPressed = False
             OpenFileDialog1.RestoreDirectory = True
             OpenFileDialog1.CheckFileExists = True
