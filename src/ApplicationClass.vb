@@ -58,7 +58,7 @@ End Class
 Public Class ApplicationClass
     Private iniPath As String = Util.UTIL_GetAbsolutePath(My.Settings.IniPath)
 
-    Private LibaryListView_Settings As New util_ListViewColumn_ReaderWriter
+    Private LibraryListView_Settings As New util_ListViewColumn_ReaderWriter
 
     Public Username As String
     Public Key As String
@@ -75,7 +75,7 @@ Public Class ApplicationClass
     Public FirstTimeRun As Boolean = True
 
 
-    ':::. Needed to make sure that the audio devices are not freed twice
+    ' Needed to make sure that the audio devices are not freed twice
     Dim FreeCalled As Boolean = True
 
     'Settings are saved as an .XML file
@@ -115,8 +115,8 @@ Public Class ApplicationClass
 
 
         w.WriteStartElement("LibraryColumns")
-        LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
-        LibaryListView_Settings.SaveToFile(w)
+        LibraryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
+        LibraryListView_Settings.SaveToFile(w)
         w.WriteEndElement()
 
         w.WriteEndDocument() 'XML data end
@@ -150,8 +150,8 @@ Public Class ApplicationClass
                     Select Case LCase(reader.Name)
                         Case LCase("LibraryScanFolders") : LibraryScanFolders = reader.ReadString()
                         Case LCase("LibraryColumns")
-                            LibaryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
-                            LibaryListView_Settings.LoadFromFile(reader, "LibraryColumns")
+                            LibraryListView_Settings.wList = frmAudioLibraryOBJ.ListView1
+                            LibraryListView_Settings.LoadFromFile(reader, "LibraryColumns")
                         Case LCase("Audio.InputDevice") : AudioSettings.RecDeviceName = reader.ReadString()
                         Case LCase("Audio.OutputDevice") : AudioSettings.DeviceName = reader.ReadString()
                         Case LCase("FirstTimeRun") : FirstTimeRun = Util.ReadBoolean(reader)
@@ -223,7 +223,6 @@ Public Class ApplicationClass
         'set the update period
         BASS_SetConfig(BASS_CONFIG_UPDATEPERIOD, 500)
 
-        ':::
         FreeCalled = False
         Return True
     End Function

@@ -33,8 +33,8 @@ Public Class AudioLibraryClass
     ''' </summary>
     Public Function GetScanDirsString() As String
         Dim ret As String = ""
-        For Each aliased As String In Me.ScanDirs
-            ret = ret & "|" & aliased
+        For Each ScanDir As String In Me.ScanDirs
+            ret = ret & "|" & ScanDir
         Next
 
         Return ret
@@ -133,11 +133,11 @@ Public Class AudioLibraryClass
     Private Function Util_ScanForAudioFiles(ByVal Path As String) As Collection
         Dim g As New Util_GetFilesClass
         ' Patterns are searched one after another, so results come grouped by extension.
-        Dim AlowedFiles() As String = {"*.wma", "*.mp3", "*.ogg"}
+        Dim AllowedFiles() As String = {"*.wma", "*.mp3", "*.ogg"}
         Dim i As Integer
         Dim res As New Collection
-        For i = 0 To AlowedFiles.Length - 1
-            g.GetFiles(Path, AlowedFiles(i))
+        For i = 0 To AllowedFiles.Length - 1
+            g.GetFiles(Path, AllowedFiles(i))
             For Each file As String In g.FilesResult
                 res.Add(file)
             Next

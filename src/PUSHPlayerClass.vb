@@ -193,12 +193,7 @@ Public Class PUSHPlayerClass
     End Sub
 
     Public Function GetCurTime() As Double
-        Dim Out As Double
-
-        Out = wClock.GetTime()
-
-        Return Out
-
+        Return wClock.GetTime()
     End Function
 
 

@@ -81,7 +81,6 @@ Public Class ProjectClass
         End Get
     End Property
 
-    ' PropertyGain.
     Public Property VoiceLevel() As Integer
         Set(ByVal Value As Integer)
             wVoiceLevel = Value

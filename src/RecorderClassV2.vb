@@ -221,18 +221,14 @@ Public Class RecorderClassV2
 
                     ' Reads only once more than BufferSize bytes are waiting, so each read takes
                     ' one large block.
-                    Dim tSize2 As Int32
-
-                    tSize2 = tSize
-
                     ' The comparison is strict, so the current buffer always keeps at least one
                     ' free byte.
-                    If tSize2 < EncBuffer.FreeSpace Then
+                    If tSize < EncBuffer.FreeSpace Then
 
-                        BASS_ChannelGetData(recHandle, EncBuffer.WriteAddress, tSize2)
+                        BASS_ChannelGetData(recHandle, EncBuffer.WriteAddress, tSize)
                         'calculate DSP
-                        GetLevelDSP(0, recHandle, EncBuffer.WriteAddress, tSize2, 0)
-                        EncBuffer.IncrementBytesWritten(tSize2)
+                        GetLevelDSP(0, recHandle, EncBuffer.WriteAddress, tSize, 0)
+                        EncBuffer.IncrementBytesWritten(tSize)
                     Else
                         SyncLock (threadLock)
                             EncBuffersCol.Add(EncBuffer, Str(EncBuffer.ID))
@@ -241,13 +237,13 @@ Public Class RecorderClassV2
                         ' The new buffer must hold the pending block. A block larger than
                         ' EncBufferSize gets a buffer 10000 bytes bigger than the block.
                         Dim T As Int32 = EncBufferSize
-                        If tSize2 > EncBufferSize Then
-                            T = tSize2 + 10000
+                        If tSize > EncBufferSize Then
+                            T = tSize + 10000
                         End If
 
                         EncBuffer = New RecorderBuffer_Class(T)
-                        BASS_ChannelGetData(recHandle, EncBuffer.WriteAddress, tSize2)
-                        EncBuffer.IncrementBytesWritten(tSize2)
+                        BASS_ChannelGetData(recHandle, EncBuffer.WriteAddress, tSize)
+                        EncBuffer.IncrementBytesWritten(tSize)
                     End If
                 End If
 

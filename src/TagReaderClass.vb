@@ -60,9 +60,7 @@ Public Class TagReaderClass
         ' A zero pointer means there is no text, which becomes an empty string.
         Dim wPtr As IntPtr = TAGS_Read(Me.wStream, Tag)
         If wPtr <> IntPtr.Zero Then
-            Dim PtrResult As IntPtr = wPtr
-            Dim wResult As String = Runtime.InteropServices.Marshal.PtrToStringAnsi(wPtr)
-            Return wResult
+            Return Runtime.InteropServices.Marshal.PtrToStringAnsi(wPtr)
         End If
 
         Return ""

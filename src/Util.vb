@@ -65,7 +65,6 @@ Module Util
     ' This returns a String with the format: mm:ss
     ' --------------------
     Public Function UTIL_GetTimeDisplay(ByVal Secs As Double) As String
-        Dim RetValue As String
         Dim mm As Integer
         Dim ss As Integer
 
@@ -75,8 +74,7 @@ Module Util
         mm = CInt(Int(Secs / 60))
         ss = CInt(Secs - mm * 60)
 
-        RetValue = Format(mm, "00") & ":" & Format(ss, "00")
-        Return RetValue
+        Return Format(mm, "00") & ":" & Format(ss, "00")
     End Function
 
 

@@ -19,7 +19,7 @@ Friend Class VUMeter_UserCtrl
 	Public Event BorderColorChange()
 	Public Event BarWidthChange()
 	Public Event Click(ByVal Sender As Object, ByVal e As System.EventArgs)
-	Public Event DblClick_renamed(ByVal Sender As Object, ByVal e As System.EventArgs)
+	Public Event DblClick(ByVal Sender As Object, ByVal e As System.EventArgs)
 	Public Event KeyDown(ByVal Sender As Object, ByVal e As KeyDownEventArgs)
 	Public Event KeyPress(ByVal Sender As Object, ByVal e As KeyPressEventArgs)
 	Public Event KeyUp(ByVal Sender As Object, ByVal e As KeyUpEventArgs)
@@ -199,7 +199,7 @@ Friend Class VUMeter_UserCtrl
 	'UPGRADE_WARNING: User Control event VUMeterCtrlX.DblClick has a new behavior.
 	Private Sub VUMeter_UserCtrl_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.DoubleClick
 		' Same as Click: the sender is this control and the arguments are Nothing.
-		RaiseEvent DblClick_renamed(Me, Nothing)
+		RaiseEvent DblClick(Me, Nothing)
 	End Sub
 	
 	''' <summary>

@@ -446,7 +446,7 @@ Public Class VoiceFilesPlayerClass
       End If
 
       '3. Find Next File to be played. - Voiceslistindex
-      For vfIndex = 0 To CInt(SortedVFList.Length - 1)
+      For vfIndex = 0 To SortedVFList.Length - 1
         ' The first take starting strictly after TimePos is next. If none does, NextVoiceFileI
         ' stays -1 and nothing more is scheduled.
         If SortedVFList(vfIndex).VoiceFileOBJ.StartTime > TimePos Then
@@ -455,7 +455,7 @@ Public Class VoiceFilesPlayerClass
         End If
       Next
       '4. Find all those previous files that should still be playing. - Voiceslistindex
-      For vfIndex = 0 To CInt(vfIndex - 1)
+      For vfIndex = 0 To vfIndex - 1
         ' A take whose end is at or after TimePos is put on the stack so PlayThread can make it
         ' the top take.
         If SortedVFList(vfIndex).VoiceFileOBJ.Length + SortedVFList(vfIndex).VoiceFileOBJ.StartTime >= TimePos Then
@@ -544,7 +544,7 @@ Public Class VoiceFilesPlayerClass
         ' their collection order.
         SortFlag = 0
         'SortFlag Determines whether a change has been made
-        For vfIndex = 0 To CInt(SortedVFList.Length - 2)
+        For vfIndex = 0 To SortedVFList.Length - 2
           If SortedVFList(vfIndex).VoiceFileOBJ.StartTime > SortedVFList(vfIndex + 1).VoiceFileOBJ.StartTime Then
             tf = SortedVFList(vfIndex)
             SortedVFList(vfIndex) = SortedVFList(vfIndex + 1)
@@ -619,7 +619,7 @@ Public Class VoiceFilesPlayerClass
 
 SkipPlay:
             NextVoiceFileI += 1
-            If NextVoiceFileI > CInt(SortedVFList.Length - 1) Then NextVoiceFileI = -1
+            If NextVoiceFileI > SortedVFList.Length - 1 Then NextVoiceFileI = -1
           End If
 
         End If

@@ -72,7 +72,7 @@ Partial Public Class frmPlayer
     Private Sub UpdateMicLevel() Handles PbMicX1.MicVolumeChange, PbMicX1.MicMuteChange
         LockMicStatusChange = True
         HScrMicLevel.Value = UTIL_FixValue(PbMicX1.MicVolume, 0, HScrMicLevel.Maximum)
-        ChkMicMute.Checked = (PbMicX1.MicMute = pbMicX.pb_MUTE_STATE.On_Renamed)
+        ChkMicMute.Checked = (PbMicX1.MicMute = pbMicX.pb_MUTE_STATE.On)
         Label16.Text = CInt(PbMicX1.MicVolume / 65535 * 100) & "%"
         LockMicStatusChange = False
     End Sub
@@ -82,7 +82,7 @@ Partial Public Class frmPlayer
     End Sub
 
     Private Sub ChkMicMute_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ChkMicMute.CheckedChanged
-        If LockMicStatusChange = False Then PbMicX1.MicMute = IIf(ChkMicMute.Checked, pbMicX.pb_MUTE_STATE.On_Renamed, pbMicX.pb_MUTE_STATE.Off)
+        If LockMicStatusChange = False Then PbMicX1.MicMute = IIf(ChkMicMute.Checked, pbMicX.pb_MUTE_STATE.On, pbMicX.pb_MUTE_STATE.Off)
     End Sub
 
     Private Sub ProjectEvents_MusicFileChanged() Handles ProjectEvents.MusicFileChanged
@@ -106,7 +106,7 @@ Partial Public Class frmPlayer
         PictureBoxRecMap.Refresh()
     End Sub
 
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRewind.Click
+    Private Sub BtnRewind_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnRewind.Click
         HScrollBar1.Value = 0
     End Sub
 
@@ -378,9 +378,7 @@ Partial Public Class frmPlayer
     End Sub
 
     Private Sub ComboEQPreset_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboEQPreset.SelectedIndexChanged
-        Dim temp As String = ComboEQPreset.SelectedItem
-
-        Project.VoiceFX.EQ.sPresetName = temp
+        Project.VoiceFX.EQ.sPresetName = ComboEQPreset.SelectedItem
         If IsPlaying Then
             Project.VoiceFX.EQ.UpdateFXSettings()
         End If
@@ -481,9 +479,7 @@ Partial Public Class frmPlayer
     End Sub
 
     Private Sub ComboMusicEQ_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboMusicEQ.SelectedIndexChanged
-        Dim temp As String = ComboMusicEQ.SelectedItem
-
-        Project.MusicFX.EQ.sPresetName = temp
+        Project.MusicFX.EQ.sPresetName = ComboMusicEQ.SelectedItem
         If IsPlaying Then
             Project.MusicFX.EQ.UpdateFXSettings()
         End If
@@ -678,8 +674,8 @@ Finished:
     End Sub
 
     Public Sub UpdateUndoRedo()
-        ToolStripButton6.Enabled = IIf(Project.UndoCount > 0, True, False)
-        ToolStripButton7.Enabled = IIf(Project.RedoCount > 0, True, False)
+        ToolStripButton6.Enabled = Project.UndoCount > 0
+        ToolStripButton7.Enabled = Project.RedoCount > 0
     End Sub
 
     Private Sub BtnUndo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ToolStripButton6.Click

@@ -19,13 +19,13 @@ Imports System.Runtime.InteropServices
     End Enum
 
     ''' <summary>
-    ''' Off and On_Renamed are the 0 and 1 a boolean control reports. No_Gain is set when the line
-    ''' has none of the control types Refresh_Renamed tries.
+    ''' Off and On are the 0 and 1 a boolean control reports. No_Gain is set when the line
+    ''' has none of the control types RefreshMicControls tries.
     ''' </summary>
     Public Enum pb_GAIN_STATE
 
         Off = &H0
-        On_Renamed = &H1
+        [On] = &H1
         No_Gain = &H63
 
     End Enum
@@ -33,7 +33,7 @@ Imports System.Runtime.InteropServices
     Public Enum pb_MUTE_STATE
 
         Off = &H0
-        On_Renamed = &H1
+        [On] = &H1
         No_Mute = &H63
 
     End Enum
@@ -662,7 +662,7 @@ Imports System.Runtime.InteropServices
                     m_MicCtrlCount = m_mxl.cControls
                     ' Reads volume, mute and gain now, so the properties hold card values before
                     ' the first tick.
-                    Refresh_Renamed()
+                    RefreshMicControls()
 
                     'Set the timer to time our refresh.
                     'The selection of the mixer should "start-up" the refresh
@@ -726,7 +726,7 @@ Imports System.Runtime.InteropServices
                 mmResult = mixerGetLineInfo(m_hMixer, dstMxl, MIXER_GETLINEINFOF_SOURCE)
 
 
-                If CBool(mmResult = rec_MIXER_RETURN_STATE.Ready) Then
+                If mmResult = rec_MIXER_RETURN_STATE.Ready Then
                     If dstMxl.dwComponentType = MIXERLINE_COMPONENTTYPE_SRC_MICROPHONE Then
 
                         GetMicLine = CType(mmResult, pb_MIXER_RETURN_STATE)
@@ -909,7 +909,7 @@ Imports System.Runtime.InteropServices
     ''' Looks up each control by type again on every call, so a control that appears or disappears
     ''' on the line is picked up on the next tick.
     ''' </summary>
-    Private Sub Refresh_Renamed()
+    Private Sub RefreshMicControls()
 
         Dim LoopCount As Integer
         Dim lastVol As Integer
@@ -920,7 +920,7 @@ Imports System.Runtime.InteropServices
         ' for now we only know this control:
         '-----------------------------------
 
-        Dim tmpVal As Object = New Object() {MIXERCONTROL_CONTROLTYPE_LOUDNESS, MIXERCONTROL_CONTROLTYPE_ONOFF, MIXERCONTROL_CONTROLTYPE_BOOLEAN, MIXERCONTROL_CONTROLTYPE_BUTTON}
+        Dim GainControlTypes As Object = New Object() {MIXERCONTROL_CONTROLTYPE_LOUDNESS, MIXERCONTROL_CONTROLTYPE_ONOFF, MIXERCONTROL_CONTROLTYPE_BOOLEAN, MIXERCONTROL_CONTROLTYPE_BUTTON}
 
         ' Values are saved before the reads, so each event below fires at most once per refresh
         ' and only on an actual change. A line with no volume control leaves m_MicVolume
@@ -958,8 +958,8 @@ Imports System.Runtime.InteropServices
         ' m_MicGain is left as No_Gain only when none of them matches. After this loop
         ' m_MixerState holds the result of the last gain lookup, not of the volume or mute
         ' lookups.
-        For LoopCount = 0 To UBound(tmpVal)
-            m_MixerState = GetMicLineControl(m_mxc_gain, m_mxl.dwLineID, tmpVal(LoopCount))
+        For LoopCount = 0 To UBound(GainControlTypes)
+            m_MixerState = GetMicLineControl(m_mxc_gain, m_mxl.dwLineID, GainControlTypes(LoopCount))
 
             If m_MixerState = pb_MIXER_RETURN_STATE.Ready Then
 
@@ -1018,10 +1018,10 @@ Imports System.Runtime.InteropServices
         lastMute = m_MicMute
         lastVol = m_MicVolume
 
-        ' Refresh_Renamed already raises MuteChange and VolumeChange; the parameterless events
+        ' RefreshMicControls already raises MuteChange and VolumeChange; the parameterless events
         ' below fire for the same changes, so handlers on both kinds are each called. A gain
         ' change raises only GainChange here.
-        Refresh_Renamed()
+        RefreshMicControls()
 
         If lastMute <> m_MicMute Then
             RaiseEvent MicMuteChange()
@@ -1043,7 +1043,7 @@ Imports System.Runtime.InteropServices
         m_mxc_mute.Initialize()
         m_mxc_volume.Initialize()
         MixerSelect = pb_MIXER_SELECT.Mixer_0
-        Refresh_Renamed()
+        RefreshMicControls()
     End Sub
 #End Region
     Private Sub pbMicX_Resize(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Resize
